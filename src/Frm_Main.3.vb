@@ -1,5 +1,4 @@
 Imports DirectShowUtility
-Imports iSafeView.mdlAvi.Sys
 Imports iSafeView.mdlAvi
 Imports iSafeView.mdlFileCtrl
 
@@ -38,12 +37,12 @@ Partial Public Class Frm_Main
                 ' Dir with a pattern restarts the search on every call, so each pass deletes the
                 ' first remaining match until it returns an empty string; a failed delete throws
                 ' and skips the folder removals below.
-                strDelFile = Dir(strAppDir & "ApTemp\0000*.jpg")
+                strDelFile = Dir(Sys.strAppDir & "ApTemp\0000*.jpg")
                 If strDelFile = "" Then Exit Do
-                My.Computer.FileSystem.DeleteFile(strAppDir & "ApTemp\" & strDelFile)
+                My.Computer.FileSystem.DeleteFile(Sys.strAppDir & "ApTemp\" & strDelFile)
             Loop
-            PuSubDlDir(strAppDir & "SdTemp\")
-            PuSubDlDir(strAppDir & "ApTemp\")
+            PuSubDlDir(Sys.strAppDir & "SdTemp\")
+            PuSubDlDir(Sys.strAppDir & "ApTemp\")
         Catch ex As Exception
             Trace.WriteLine("Folder Del error!!")
         End Try
@@ -52,7 +51,7 @@ Partial Public Class Frm_Main
         Try
             ' Substring(0, 2) keeps the drive letter and colon, e.g. "E:\..." gives "E:"; a
             ' shorter strRootDir throws and only the trace below runs.
-            Eject(strRootDir.Substring(0, 2))
+            Eject(Sys.strRootDir.Substring(0, 2))
         Catch ex As Exception
             Trace.WriteLine("SD Eject error!!")
         End Try
@@ -314,19 +313,19 @@ Partial Public Class Frm_Main
         mstrFileName = CStr(0)
         mstrNextFileName = mstrFileName
         ReDim JpgComm(0)
-        Call PuSubGetJpgComment(MkAvi.strSavePath & strAllTitle(MkAvi.intArrayNo) & "_" & mstrNextFileName & ".dat")
-        Call PuSubReadSubData(MkAvi.strSavePath & strAllTitle(MkAvi.intArrayNo) & "_" & mstrNextFileName & ".bas")
+        Call PuSubGetJpgComment(Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".dat")
+        Call PuSubReadSubData(Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".bas")
         WebBrowser1.Stop()
-        Call PrSubMkGmapJs(MkAvi.strSavePath & "isfv.js")
-        Call PrSubMkGmapHtml(MkAvi.strSavePath & strAllTitle(MkAvi.intArrayNo) & "_" & mstrNextFileName & ".html")
-        If Not structEncTime Is Nothing Then
-            MkAvi.lngDevTime = structEncTime(MkAvi.intArrayNo).lngDevTim
+        Call PrSubMkGmapJs(Sys.MkAvi.strSavePath & "isfv.js")
+        Call PrSubMkGmapHtml(Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".html")
+        If Not Sys.structEncTime Is Nothing Then
+            Sys.MkAvi.lngDevTime = Sys.structEncTime(Sys.MkAvi.intArrayNo).lngDevTim
         End If
 
         ' Total time and the .dat, .bas and map files are loaded for the new clip before its graph
         ' is created from the .avi of the same name.
         intTotalTime = PrFncTotalTime(CInt(mstrNextFileName))
-        CreateGraphFromFile(MkAvi.strSavePath & strAllTitle(MkAvi.intArrayNo) & "_" & mstrNextFileName & ".avi", mGrp)
+        CreateGraphFromFile(Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".avi", mGrp)
         Btn_BSlw.ImageKey = "BkSlow.png"
         Btn_FSlw.ImageKey = "FwSlow.png"
         intSlwMtnStat = 0
@@ -379,7 +378,7 @@ Partial Public Class Frm_Main
         If SBLbl_Status.ForeColor = Color.Red Then
             ' While loading (red status), stepping forward is refused unless a clip beyond the
             ' next one is already saved, e.g. current 3 with intSaveNo 4 exits.
-            If MkAvi.intSaveNo <= CInt(mstrFileName) + 1 Then Exit Sub
+            If Sys.MkAvi.intSaveNo <= CInt(mstrFileName) + 1 Then Exit Sub
         End If
 
         Btn_Fore.ImageKey = "Forw_ch30.png"
@@ -492,8 +491,8 @@ Partial Public Class Frm_Main
         Me.PicGraph.Refresh()
 
         ' Device time and overwrite count are cleared for the next clip chosen from the menu.
-        MkAvi.lngDevTime = 0
-        MkAvi.intOverWrite = 0
+        Sys.MkAvi.lngDevTime = 0
+        Sys.MkAvi.intOverWrite = 0
 
     End Sub
 
@@ -602,7 +601,7 @@ Partial Public Class Frm_Main
         ' Named by date and time to the second on the desktop; two saves within the same second
         ' get the same name.
         strFileName = String.Format("{0:yyMMdd_HHmmss}", Now) & ".jpg"
-        strFullPath = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\" & strFileName
+        strFullPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), strFileName)
         If mintGraphState = 1 Then
             Call PrSubMkJpg_Export(mGrp, strFullPath)
         Else
@@ -620,7 +619,7 @@ Partial Public Class Frm_Main
         If BtnMkData.ImageKey = "csv30.png" Then Exit Sub            ''    変なタイミングでbutton.PerformClickを使わない
         If BtnMkData.ImageKey = "avi_out.png" Then
             ' An AVI export is refused while intMkComp for this clip is still 0.
-            If intMkComp(MkAvi.intArrayNo) = 0 Then
+            If Sys.intMkComp(Sys.MkAvi.intArrayNo) = 0 Then
                 MessageBox.Show("データ作成中です。" & vbCrLf & "作成終了後、Aviファイル出力可能です。", "しばらくお待ちください", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
@@ -666,8 +665,8 @@ Partial Public Class Frm_Main
                 ' Exports at most eight clips, the current one through current + 7, capped at
                 ' intSaveNo; e.g. current 3 with intSaveNo 20 gives 3 to 10, with intSaveNo 6
                 ' gives 3 to 6.
-                If MkAvi.intSaveNo <= CInt(mstrFileName) + 7 Then
-                    TmpInt2 = MkAvi.intSaveNo
+                If Sys.MkAvi.intSaveNo <= CInt(mstrFileName) + 7 Then
+                    TmpInt2 = Sys.MkAvi.intSaveNo
                 Else
                     TmpInt2 = CInt(mstrFileName) + 7
                 End If

@@ -4,13 +4,6 @@ Imports DirectShowUtility
 Partial Public Class Frm_Main
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' The track bar holds position in hundredths of a second, so 12.34 s is stored as 1234.
-    ''' </summary>
-    Private Const POSITIONBIAS As Double = 100
-
-    Private Declare Function GetTickCount Lib "kernel32" () As Integer
-
     '//Timer event
     Private Sub Timer_View_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles Timer_View.Tick

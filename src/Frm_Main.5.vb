@@ -241,7 +241,7 @@ Partial Public Class Frm_Main
 
                 '１ページに６個表示する
                 If i < 6 Then
-                    strFile = Sys.strAppDir & "ApTemp\" & Sys.strAllTitle(intCount) & ".jpg"
+                    strFile = IO.Path.Combine(Sys.strAppDir, "ApTemp", Sys.strAllTitle(intCount) & ".jpg")
                     Me.Labels(i).Text = PrFncGetDate(Sys.strAllTitle(intCount))
 
                     With PictBoxs(i)
@@ -518,7 +518,7 @@ Partial Public Class Frm_Main
 
                     '１ページに６個表示する
                     If i < 6 Then
-                        strFile = Sys.strAppDir & "ApTemp\" & Sys.strAllTitle(intCount) & ".jpg"
+                        strFile = IO.Path.Combine(Sys.strAppDir, "ApTemp", Sys.strAllTitle(intCount) & ".jpg")
                         Me.Labels(i).Text = PrFncGetDate(Sys.strAllTitle(intCount))
 
                         With PictBoxs(i)
@@ -598,7 +598,7 @@ Partial Public Class Frm_Main
                     End If
                 End With
             Else
-                strFile = Sys.strAppDir & "ApTemp\" & Sys.strAllTitle(j) & ".jpg"
+                strFile = IO.Path.Combine(Sys.strAppDir, "ApTemp", Sys.strAllTitle(j) & ".jpg")
                 Me.Labels(i).Text = PrFncGetDate(Sys.strAllTitle(j))
 
                 With PictBoxs(i)
@@ -644,7 +644,7 @@ Partial Public Class Frm_Main
                     End If
                 End With
             Else
-                strFile = Sys.strAppDir & "ApTemp\" & Sys.strAllTitle(j) & ".jpg"
+                strFile = IO.Path.Combine(Sys.strAppDir, "ApTemp", Sys.strAllTitle(j) & ".jpg")
                 Me.Labels(i).Text = PrFncGetDate(Sys.strAllTitle(j))
 
                 With PictBoxs(i)

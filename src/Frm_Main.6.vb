@@ -16,11 +16,6 @@ Partial Public Class Frm_Main
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Trackbar ticks per second of video.
-    ''' </summary>
-    Const POSITIONBIAS As Double = 100.0
-
-    ''' <summary>
     ''' Both graphs are kept in step, so whichever one is active has the same setting.
     ''' </summary>
     Private Sub SetAdjustType(ByVal Value As FilterGraphManager.AdjustTypeValue)
@@ -117,6 +112,14 @@ Partial Public Class Frm_Main
     Private Function PrFncChkDrvTyp_Remv() As Boolean
         Dim drv As IO.DriveInfo() = System.IO.DriveInfo.GetDrives()
         Dim Flg As Boolean = False
+        Dim strCard As String = Environment.GetEnvironmentVariable("SDCARD_ROOT")
+
+        ' SDCARD_ROOT names a card folder on this machine; it gets the same checks as a drive.
+        If strCard <> Nothing Then
+            strCard = strCard.TrimEnd("/"c, "\"c) & IO.Path.DirectorySeparatorChar
+            If PuFncFileExist(strCard & "system.sys") And PuFncDirExist(strCard & "0") And PuFncDirExist(strCard & "1") Then Sys.strRootDir = strCard : Flg = True
+            Return Flg
+        End If
 
         'チェックルーチン
         For Each ds As IO.DriveInfo In drv

@@ -332,7 +332,7 @@ Partial Public Class Frm_Main
         ' Bitmap starts at the last row and uses a negative stride. For a width of 640, the stride
         ' is -2560 and the scan starts at img + iLen - 2560. This only holds for 32bpp frames
         ' whose pixel data ends the buffer.
-        pBmp = New Bitmap(iWidth, iHeight, -1 * (iWidth * 4), Imaging.PixelFormat.Format32bppRgb, CType(CInt(img) + (iLen - 1 * (iWidth * 4)), IntPtr))
+        pBmp = New Bitmap(iWidth, iHeight, -1 * (iWidth * 4), Imaging.PixelFormat.Format32bppRgb, CType(CLng(img) + (iLen - 1 * (iWidth * 4)), IntPtr))
         ' nBmp copies the pixels, so the saved JPEG no longer depends on the unmanaged buffer
         ' behind pBmp.
         Dim nBmp As New Bitmap(pBmp, iWidth, iHeight)

@@ -1,0 +1,72 @@
+Imports System.IO
+
+Module mdlFileCtrl
+
+    Private Const GENERIC_READ As Integer = &H80000000
+    Private Const FILE_SHARE_READ As Integer = 1
+    Private Const FILE_SHARE_WRITE As Integer = 2
+    Private Const OPEN_EXISTING As Integer = 3
+    Private Const IOCTL_STORAGE_EJECT_MEDIA As Integer = &H2D4808
+
+    Private Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As IntPtr, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As IntPtr) As IntPtr
+    Private Declare Function DeviceIoControl Lib "kernel32" (ByVal hDevice As IntPtr, ByVal dwIoControlCode As Integer, ByVal lpInBuffer As IntPtr, ByVal nInBufferSize As Integer, ByVal lpOutBuffer As IntPtr, ByVal nOutBufferSize As Integer, ByRef lpBytesReturned As Integer, ByVal lpOverlapped As IntPtr) As Boolean
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Boolean
+
+    '----------------------------------------------------------------
+    '   アプリケーションのフォルダ（区切り文字で終わる）
+    '----------------------------------------------------------------
+    Public Function PuFncAppPath() As String
+        Return System.Windows.Forms.Application.StartupPath & Path.DirectorySeparatorChar
+    End Function
+
+    Public Sub PuSubMkDir(ByVal pPath As String)
+        Directory.CreateDirectory(pPath)
+    End Sub
+
+    '----------------------------------------------------------------
+    '   フォルダとその中身をすべて削除
+    '----------------------------------------------------------------
+    Public Sub PuSubDlDir(ByVal pPath As String)
+        Directory.Delete(pPath, True)
+    End Sub
+
+    Public Function PuFncFileExist(ByVal pPath As String) As Boolean
+        Return File.Exists(pPath)
+    End Function
+
+    Public Function PuFncDirExist(ByVal pPath As String) As Boolean
+        Return Directory.Exists(pPath)
+    End Function
+
+    '----------------------------------------------------------------
+    '   pPath を含むドライブの容量(バイト)　pKind 1:全容量 2:空き容量
+    '----------------------------------------------------------------
+    Public Function PuFncGetDrvFree(ByVal pPath As String, ByVal pKind As Integer) As Long
+        Dim strFull As String = Path.GetFullPath(pPath)
+        Dim drvHit As DriveInfo = Nothing
+
+        ' The drive whose root is the longest start of the path holds it.
+        For Each drv As DriveInfo In DriveInfo.GetDrives()
+            If strFull.StartsWith(drv.Name, StringComparison.OrdinalIgnoreCase) Then
+                If drvHit Is Nothing OrElse drv.Name.Length > drvHit.Name.Length Then drvHit = drv
+            End If
+        Next
+        If pKind = 1 Then
+            Return drvHit.TotalSize
+        Else
+            Return drvHit.AvailableFreeSpace
+        End If
+    End Function
+
+    '----------------------------------------------------------------
+    '   SDカードのイジェクト　pDrive: "E:"
+    '----------------------------------------------------------------
+    Public Sub Eject(ByVal pDrive As String)
+        Dim hDrv As IntPtr = CreateFile("\\.\" & pDrive, GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        Dim intRet As Integer
+
+        DeviceIoControl(hDrv, IOCTL_STORAGE_EJECT_MEDIA, IntPtr.Zero, 0, IntPtr.Zero, 0, intRet, IntPtr.Zero)
+        CloseHandle(hDrv)
+    End Sub
+
+End Module
