@@ -347,7 +347,7 @@ Partial Public Class Frm_Main
                         intSlwMtnStat = 0
                         ' The map page is rebuilt only when the browser is not showing the opening
                         ' page.
-                        If WebBrowser1.Url.LocalPath <> PuFncAppPath() & "ApTemp\isfv_op.html" Then
+                        If WebBrowser1.Url.LocalPath <> IO.Path.Combine(PuFncAppPath(), "ApTemp", "isfv_op.html") Then
                             PrSubMkGmapJs(Sys.MkAvi.strSavePath & "isfv.js")
                             PrSubMkGmapHtml(Sys.MkAvi.strSavePath _
                                     & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".html")
@@ -376,7 +376,7 @@ Partial Public Class Frm_Main
                     PrSubJsCnt_Renew(intHH, pGrp.Duration)
                 End If
             End If
-            If WebBrowser1.Url.LocalPath <> PuFncAppPath() & "ApTemp\isfv_op.html" Then
+            If WebBrowser1.Url.LocalPath <> IO.Path.Combine(PuFncAppPath(), "ApTemp", "isfv_op.html") Then
                 If WebBrowser1.Visible = True Then PicGmpClose.Visible = True
             Else
                 PicGmpClose.Visible = False
@@ -432,7 +432,7 @@ Partial Public Class Frm_Main
                 If Sys.structEncTime IsNot Nothing Then
                     Sys.MkAvi.lngDevTime = Sys.structEncTime(Sys.MkAvi.intArrayNo).lngDevTim
                 End If
-                If WebBrowser1.Url.LocalPath <> PuFncAppPath() & "ApTemp\isfv_op.html" Then
+                If WebBrowser1.Url.LocalPath <> IO.Path.Combine(PuFncAppPath(), "ApTemp", "isfv_op.html") Then
                     PrSubMkGmapJs(Sys.MkAvi.strSavePath & "isfv.js")
                     PrSubMkGmapHtml(Sys.MkAvi.strSavePath _
                             & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".html")

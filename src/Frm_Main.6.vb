@@ -464,7 +464,7 @@ Partial Public Class Frm_Main
                 With WebBrowser1
                     .ScriptErrorsSuppressed = True
 
-                    If .Url.LocalPath <> PuFncAppPath() & "ApTemp\isfv_op.html" Then
+                    If .Url.LocalPath <> IO.Path.Combine(PuFncAppPath(), "ApTemp", "isfv_op.html") Then
                         .Navigate("about:blank")
                     End If
                     Dim intosFlg As System.OperatingSystem

@@ -1,49 +1,99 @@
 ' Stands in for a browser engine. Mono's System.Windows.Forms.WebBrowser has no engine on this
-' machine; with MONO_BROWSER_ENGINE=webkit it loads the assembly "mono-webkit" and creates
-' Mono.WebKit.WebBrowser (Mono.WebBrowser.Manager.GetNewInstance). This one renders nothing:
-' navigating only raises LoadStarted, LoadCommited, ProgressChanged and LoadFinished for the
-' address, so WebBrowser.Url, Navigating, Navigated and DocumentCompleted behave as after a load.
-' Everything else does nothing and answers Nothing, False or 0.
+' machine; with MONO_BROWSER_ENGINE=webkit, Mono.WebBrowser.Manager.GetNewInstance loads the
+' assembly "mono-webkit" (Assembly.LoadWithPartialName), creates "Mono.WebKit.WebBrowser" with
+' Assembly.CreateInstance and casts it to Mono.WebBrowser.IWebBrowser. This engine renders
+' nothing: navigating only raises LoadStarted, LoadCommited, ProgressChanged and LoadFinished for
+' the address, so WebBrowser.Url, Navigating, Navigated and DocumentCompleted behave as after a
+' load. Everything else does nothing and answers Nothing, "", False or 0.
+'
+' VB cannot implement IWebBrowser directly: its CreateNewWindow event has a delegate that returns
+' Boolean, and VB declares no such event (BC31084). So WebBrowser carries a ProxyAttribute, and
+' creating it hands out a remoting proxy (Engine) that answers every IWebBrowser call.
+Imports System.Collections.Generic
 Imports System.Reflection
+Imports System.Runtime.Remoting.Activation
 Imports System.Runtime.Remoting.Messaging
 Imports System.Runtime.Remoting.Proxies
+Imports System.Runtime.Remoting.Services
 Imports Mono.WebBrowser
 Imports Mono.WebBrowser.DOM
 
 Namespace Mono.WebKit
 
-    Public Class WebBrowser
-        Implements IWebBrowser, INavigation
+    ' The class Mono creates by name; what it gets back is an Engine's proxy.
+    <EngineProxy>
+    Public NotInheritable Class WebBrowser
+        Inherits ContextBoundObject
+    End Class
 
-        ' The page last loaded; Nothing until the first navigation, so Url stays Nothing till then.
+    <AttributeUsage(AttributeTargets.Class)>
+    Public NotInheritable Class EngineProxyAttribute
+        Inherits ProxyAttribute
+
+        Public Overrides Function CreateInstance(serverType As Type) As MarshalByRefObject
+            Return DirectCast(New Engine().GetTransparentProxy(), MarshalByRefObject)
+        End Function
+    End Class
+
+    Friend NotInheritable Class Engine
+        Inherits RealProxy
+        Implements INavigation
+
+        ' Handlers the control attached to the engine's events, by event name.
+        Private ReadOnly handlers As New Dictionary(Of String, [Delegate])
+        ' The page last loaded; Nothing before the first one, so Url stays Nothing till then.
+        ' After LoadFinished, WebBrowser.Url is read from Document.Url.
         Private currentDocument As IDocument
-        Private offlineMode As Boolean
 
-        Public Event KeyDown As NodeEventHandler Implements IWebBrowser.KeyDown
-        Public Event KeyPress As NodeEventHandler Implements IWebBrowser.KeyPress
-        Public Event KeyUp As NodeEventHandler Implements IWebBrowser.KeyUp
-        Public Event MouseClick As NodeEventHandler Implements IWebBrowser.MouseClick
-        Public Event MouseDoubleClick As NodeEventHandler Implements IWebBrowser.MouseDoubleClick
-        Public Event MouseDown As NodeEventHandler Implements IWebBrowser.MouseDown
-        Public Event MouseEnter As NodeEventHandler Implements IWebBrowser.MouseEnter
-        Public Event MouseLeave As NodeEventHandler Implements IWebBrowser.MouseLeave
-        Public Event MouseMove As NodeEventHandler Implements IWebBrowser.MouseMove
-        Public Event MouseUp As NodeEventHandler Implements IWebBrowser.MouseUp
-        Public Event Focus As EventHandler Implements IWebBrowser.Focus
-        Public Event Alert As AlertEventHandler Implements IWebBrowser.Alert
-        Public Event LoadStarted As LoadStartedEventHandler Implements IWebBrowser.LoadStarted
-        Public Event LoadCommited As LoadCommitedEventHandler Implements IWebBrowser.LoadCommited
-        Public Event ProgressChanged As ProgressChangedEventHandler Implements IWebBrowser.ProgressChanged
-        Public Event LoadFinished As LoadFinishedEventHandler Implements IWebBrowser.LoadFinished
-        Public Event StatusChanged As StatusChangedEventHandler Implements IWebBrowser.StatusChanged
-        Public Event SecurityChanged As SecurityChangedEventHandler Implements IWebBrowser.SecurityChanged
-        Public Event ContextMenuShown As ContextMenuEventHandler Implements IWebBrowser.ContextMenuShown
-        Public Event NavigationRequested As NavigationRequestedEventHandler Implements IWebBrowser.NavigationRequested
+        ' Typed as IWebBrowser, not as the context-bound WebBrowser: Mono calls a proxy of a
+        ' context-bound class straight through, past Invoke, from a thread with no context (the
+        ' finalizer calling Shutdown), and that fails with "Method has no body".
+        Public Sub New()
+            MyBase.New(GetType(IWebBrowser))
+        End Sub
 
-        Public Sub AddCreateNewWindow(value As CreateNewWindowEventHandler) Implements IWebBrowser.add_CreateNewWindow
-        End Sub
-        Public Sub RemoveCreateNewWindow(value As CreateNewWindowEventHandler) Implements IWebBrowser.remove_CreateNewWindow
-        End Sub
+        ' Every call on the proxy: the constructor, then IWebBrowser's members.
+        Public Overrides Function Invoke(msg As IMessage) As IMessage
+            Dim construction = TryCast(msg, IConstructionCallMessage)
+            If construction IsNot Nothing Then
+                Return EnterpriseServicesHelper.CreateConstructionReturnMessage(
+                    construction, DirectCast(GetTransparentProxy(), MarshalByRefObject))
+            End If
+            Dim callMessage = DirectCast(msg, IMethodCallMessage)
+            Dim name = callMessage.MethodName
+            Dim result As Object
+            If name.StartsWith("add_", StringComparison.Ordinal) Then
+                handlers(name.Substring(4)) = [Delegate].Combine(Handler(name.Substring(4)), DirectCast(callMessage.Args(0), [Delegate]))
+                result = Nothing
+            ElseIf name.StartsWith("remove_", StringComparison.Ordinal) Then
+                handlers(name.Substring(7)) = [Delegate].Remove(Handler(name.Substring(7)), DirectCast(callMessage.Args(0), [Delegate]))
+                result = Nothing
+            ElseIf name = "Load" OrElse name = "get_Initialized" Then
+                result = True      ' WebBrowserBase attaches its handlers only when Load returns True
+            ElseIf name = "get_Navigation" Then
+                result = Me
+            ElseIf name = "get_Document" Then
+                result = currentDocument
+            ElseIf name = "Shutdown" Then
+                currentDocument = Nothing
+                result = Nothing
+            Else
+                result = DefaultFor(DirectCast(callMessage.MethodBase, MethodInfo).ReturnType)
+            End If
+            Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+        End Function
+
+        Private Function Handler(eventName As String) As [Delegate]
+            Dim found As [Delegate] = Nothing
+            handlers.TryGetValue(eventName, found)
+            Return found
+        End Function
+
+        Friend Shared Function DefaultFor(returnType As Type) As Object
+            If returnType Is GetType(String) Then Return String.Empty
+            If returnType.IsValueType AndAlso returnType IsNot GetType(Void) Then Return Activator.CreateInstance(returnType)
+            Return Nothing
+        End Function
 
         ' --- Navigation: the one thing this engine does. Events are raised before Go returns. ---
 
@@ -51,13 +101,14 @@ Namespace Mono.WebKit
             ' WebBrowser turns each address into a System.Uri; one that is not absolute is ignored.
             Dim parsed As Uri = Nothing
             If url Is Nothing OrElse Not Uri.TryCreate(url, UriKind.Absolute, parsed) Then Return
+            Dim sender = GetTransparentProxy()
             Dim starting As New LoadStartedEventArgs(url, String.Empty)
-            RaiseEvent LoadStarted(Me, starting)         ' Navigating
+            DirectCast(Handler("LoadStarted"), LoadStartedEventHandler)?.Invoke(sender, starting)     ' Navigating
             If starting.Cancel Then Return
             currentDocument = DocumentStandIn.Create(url)
-            RaiseEvent LoadCommited(Me, New LoadCommitedEventArgs(url))   ' sets Url; Navigated
-            RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(100, 100))
-            RaiseEvent LoadFinished(Me, New LoadFinishedEventArgs(url))   ' DocumentCompleted
+            DirectCast(Handler("LoadCommited"), LoadCommitedEventHandler)?.Invoke(sender, New LoadCommitedEventArgs(url))  ' Url, Navigated
+            DirectCast(Handler("ProgressChanged"), ProgressChangedEventHandler)?.Invoke(sender, New ProgressChangedEventArgs(100, 100))
+            DirectCast(Handler("LoadFinished"), LoadFinishedEventHandler)?.Invoke(sender, New LoadFinishedEventArgs(url))  ' DocumentCompleted
         End Sub
 
         Public Sub Go(url As String, flags As LoadFlags) Implements INavigation.Go
@@ -108,82 +159,10 @@ Namespace Mono.WebKit
             End Get
         End Property
 
-        ' --- The engine as the control sees it. ---
-
-        ' WebBrowserBase wires up the events above only when Load returns True.
-        Public Function Load(handle As IntPtr, width As Integer, height As Integer) As Boolean Implements IWebBrowser.Load
-            Return True
-        End Function
-
-        Public ReadOnly Property Initialized As Boolean Implements IWebBrowser.Initialized
-            Get
-                Return True
-            End Get
-        End Property
-
-        Public ReadOnly Property Navigation As INavigation Implements IWebBrowser.Navigation
-            Get
-                Return Me
-            End Get
-        End Property
-
-        ' After LoadFinished, WebBrowser.Url is read from Document.Url.
-        Public ReadOnly Property Document As IDocument Implements IWebBrowser.Document
-            Get
-                Return currentDocument
-            End Get
-        End Property
-
-        Public ReadOnly Property Window As IWindow Implements IWebBrowser.Window
-            Get
-                Return Nothing
-            End Get
-        End Property
-
-        Public Property Offline As Boolean Implements IWebBrowser.Offline
-            Get
-                Return offlineMode
-            End Get
-            Set(value As Boolean)
-                offlineMode = value
-            End Set
-        End Property
-
-        Public Sub Shutdown() Implements IWebBrowser.Shutdown
-            currentDocument = Nothing
-        End Sub
-
-        Public Sub FocusIn(focus As FocusOption) Implements IWebBrowser.FocusIn
-        End Sub
-
-        Public Sub FocusOut() Implements IWebBrowser.FocusOut
-        End Sub
-
-        Public Sub Activate() Implements IWebBrowser.Activate
-        End Sub
-
-        Public Sub Deactivate() Implements IWebBrowser.Deactivate
-        End Sub
-
-        Public Sub Resize(width As Integer, height As Integer) Implements IWebBrowser.Resize
-        End Sub
-
-        Public Sub Render(data As Byte()) Implements IWebBrowser.Render
-        End Sub
-
-        Public Sub Render(html As String) Implements IWebBrowser.Render
-        End Sub
-
-        Public Sub Render(html As String, uri As String, contentType As String) Implements IWebBrowser.Render
-        End Sub
-
-        Public Sub ExecuteScript(script As String) Implements IWebBrowser.ExecuteScript
-        End Sub
-
     End Class
 
     ' The loaded page as WebBrowser sees it. IDocument has some ninety members; a proxy answers
-    ' them all: Url gives the address, strings are "", other values their defaults, objects Nothing.
+    ' them all: Url gives the address, the rest as Engine.DefaultFor.
     Friend NotInheritable Class DocumentStandIn
         Inherits RealProxy
 
@@ -200,15 +179,8 @@ Namespace Mono.WebKit
 
         Public Overrides Function Invoke(msg As IMessage) As IMessage
             Dim callMessage = DirectCast(msg, IMethodCallMessage)
-            Dim returnType = DirectCast(callMessage.MethodBase, MethodInfo).ReturnType
-            Dim result As Object = Nothing
-            If callMessage.MethodName = "get_Url" Then
-                result = address
-            ElseIf returnType Is GetType(String) Then
-                result = String.Empty
-            ElseIf returnType.IsValueType AndAlso returnType IsNot GetType(Void) Then
-                result = Activator.CreateInstance(returnType)
-            End If
+            Dim result = If(callMessage.MethodName = "get_Url", address,
+                            Engine.DefaultFor(DirectCast(callMessage.MethodBase, MethodInfo).ReturnType))
             Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
         End Function
 

@@ -1,0 +1,18 @@
+#!/usr/bin/env bash
+# Starts the viewer under Xvfb on a card written by the SD card stand-in (stubs/SdCard).
+# Arguments go to the card writer (see README). DISPLAY set: uses that display instead of Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+
+dotnet build src/iSafeView.vbproj -c Release -nologo -v q
+dotnet build stubs/SdCard/SdCard.vbproj -c Release -nologo -v q
+export SDCARD_ROOT=/dev/shm/isafe-card/
+rm -rf "$SDCARD_ROOT"
+mono stubs/SdCard/bin/Release/net48/SdCard.exe "$SDCARD_ROOT" "$@"
+mkdir -p "$HOME/Desktop"
+
+export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit
+if [ -n "${DISPLAY:-}" ]; then
+    exec mono src/bin/Release/net48/iSafeView.exe
+fi
+exec xvfb-run -a -s "-screen 0 1280x1024x24" mono src/bin/Release/net48/iSafeView.exe

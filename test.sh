@@ -1,0 +1,18 @@
+#!/usr/bin/env bash
+# Installs what the build, the program and the tests need, builds everything and runs the tests
+# under Xvfb with xunit's console runner on Mono.
+set -euo pipefail
+cd "$(dirname "$0")"
+
+pkgs="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-webbrowser4.0-cil
+      libmono-i18n4.0-all libmono-system-xml-linq4.0-cil libgdiplus xvfb xauth fonts-ipafont-gothic gcc libc6-dev"
+if ! dpkg -s $pkgs >/dev/null 2>&1; then
+    apt-get update -qq
+    DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $pkgs >/dev/null
+fi
+
+dotnet build tests/iSafeView.Tests/iSafeView.Tests.vbproj -c Release -nologo -v q
+packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
+export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+    tests/iSafeView.Tests/bin/Release/net48/iSafeView.Tests.dll -parallel none "$@"
