@@ -11,6 +11,7 @@ Module mdlFileCtrl
     Private Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As IntPtr, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As IntPtr) As IntPtr
     Private Declare Function DeviceIoControl Lib "kernel32" (ByVal hDevice As IntPtr, ByVal dwIoControlCode As Integer, ByVal lpInBuffer As IntPtr, ByVal nInBufferSize As Integer, ByVal lpOutBuffer As IntPtr, ByVal nOutBufferSize As Integer, ByRef lpBytesReturned As Integer, ByVal lpOverlapped As IntPtr) As Boolean
     Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Boolean
+    Private Declare Function statvfs Lib "libc" (ByVal path As String, ByVal buf As Byte()) As Integer
 
     '----------------------------------------------------------------
     '   アプリケーションのフォルダ（区切り文字で終わる）
@@ -20,14 +21,14 @@ Module mdlFileCtrl
     End Function
 
     Public Sub PuSubMkDir(ByVal pPath As String)
-        Directory.CreateDirectory(pPath)
+        Directory.CreateDirectory(pPath.Replace("\"c, Path.DirectorySeparatorChar))
     End Sub
 
     '----------------------------------------------------------------
     '   フォルダとその中身をすべて削除
     '----------------------------------------------------------------
     Public Sub PuSubDlDir(ByVal pPath As String)
-        Directory.Delete(pPath, True)
+        Directory.Delete(pPath.Replace("\"c, Path.DirectorySeparatorChar), True)
     End Sub
 
     Public Function PuFncFileExist(ByVal pPath As String) As Boolean
@@ -42,19 +43,19 @@ Module mdlFileCtrl
     '   pPath を含むドライブの容量(バイト)　pKind 1:全容量 2:空き容量
     '----------------------------------------------------------------
     Public Function PuFncGetDrvFree(ByVal pPath As String, ByVal pKind As Integer) As Long
-        Dim strFull As String = Path.GetFullPath(pPath)
-        Dim drvHit As DriveInfo = Nothing
+        ' Mono's DriveInfo knows only the root file system on Linux, so there libc's statvfs
+        ' measures the file system that holds pPath (f_frsize at 8, f_blocks at 16, f_bavail at 32).
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Dim bytStat(111) As Byte
+            statvfs(pPath.Replace("\"c, Path.DirectorySeparatorChar), bytStat)
+            Return BitConverter.ToInt64(bytStat, 8) * BitConverter.ToInt64(bytStat, If(pKind = 1, 16, 32))
+        End If
 
-        ' The drive whose root is the longest start of the path holds it.
-        For Each drv As DriveInfo In DriveInfo.GetDrives()
-            If strFull.StartsWith(drv.Name, StringComparison.OrdinalIgnoreCase) Then
-                If drvHit Is Nothing OrElse drv.Name.Length > drvHit.Name.Length Then drvHit = drv
-            End If
-        Next
+        Dim drv As New DriveInfo(Path.GetPathRoot(Path.GetFullPath(pPath)))
         If pKind = 1 Then
-            Return drvHit.TotalSize
+            Return drv.TotalSize
         Else
-            Return drvHit.AvailableFreeSpace
+            Return drv.AvailableFreeSpace
         End If
     End Function
 
