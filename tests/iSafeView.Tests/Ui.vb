@@ -1,0 +1,121 @@
+Imports System.Reflection
+Imports System.Threading
+Imports iSafeView
+
+''' <summary>
+''' Runs the program's main form, its default instance, on a UI thread of its own as the program
+''' does, on a card written by the SD card stand-in, and answers the message boxes it shows.
+''' </summary>
+Public NotInheritable Class Ui
+    Implements IDisposable
+
+    Public Main As Frm_Main
+    Public ReadOnly Card As String
+    Private ReadOnly uiThread As Thread
+
+    ''' <summary>Writes a card (Nothing: no card) and starts the program on it.</summary>
+    Public Sub New(Optional options As SdCard.CardOptions = Nothing, Optional noCard As Boolean = False)
+        Card = Path.Combine(Path.GetTempPath(), "isafe-card-" & Guid.NewGuid().ToString("N")) & "/"
+        If Not noCard Then SdCard.Card.Write(Card, If(options, New SdCard.CardOptions))
+        Environment.SetEnvironmentVariable("SDCARD_ROOT", If(noCard, Nothing, Card))
+        Dim ready As New ManualResetEvent(False)
+        uiThread = New Thread(Sub()
+                                  Main = iSafeView.My.MyProject.Forms.Frm_Main
+                                  ready.Set()
+                                  Application.Run(Main)
+                              End Sub)
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
+        ready.WaitOne()
+    End Sub
+
+    ''' <summary>Runs f on the UI thread and returns its result.</summary>
+    Public Function Run(Of T)(f As Func(Of T)) As T
+        Return DirectCast(Main.Invoke(f), T)
+    End Function
+
+    Public Sub Run(a As Action)
+        Main.Invoke(a)
+    End Sub
+
+    ''' <summary>A private field or property of the main form, read on the UI thread.</summary>
+    Public Function Field(name As String) As Object
+        Return Run(Function() Member(Main, name))
+    End Function
+
+    Public Shared Function Member(target As Object, name As String) As Object
+        Dim t As Type = target.GetType()
+        Const flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim f As FieldInfo = t.GetField(name, flags)
+        If f IsNot Nothing Then Return f.GetValue(target)
+        Return t.GetProperty(name, flags).GetValue(target, Nothing)
+    End Function
+
+    ''' <summary>Calls a private method of the main form on the UI thread.</summary>
+    Public Function Calls(name As String, ParamArray args() As Object) As Object
+        Return Run(Function() Main.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Main, args))
+    End Function
+
+    ''' <summary>Waits for the condition, checked on the UI thread.</summary>
+    Public Sub WaitFor(cond As Func(Of Boolean), Optional seconds As Integer = 30, Optional what As String = "condition")
+        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do
+            If Run(cond) Then Return
+            If DateTime.Now > limit Then Throw New TimeoutException("waited for " & what)
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
+    ''' <summary>The message box shown now: its caption and text, or Nothing after the wait.</summary>
+    Public Shared Function OpenBox(Optional seconds As Integer = 30) As Form
+        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then Return f
+            Next
+            If DateTime.Now > limit Then Return Nothing
+            Thread.Sleep(100)
+        Loop
+    End Function
+
+    Public Shared Function BoxText(box As Form) As String
+        Return CStr(Member(box, "msgbox_text"))
+    End Function
+
+    ''' <summary>Waits for a box whose text holds the words, answers it and returns its text.</summary>
+    Public Shared Function Answer(words As String, result As DialogResult, Optional seconds As Integer = 60) As String
+        Dim box As Form = OpenBox(seconds)
+        Assert.True(box IsNot Nothing, "no message box with """ & words & """")
+        Dim text As String = BoxText(box)
+        Assert.Contains(words, text)
+        box.Invoke(Sub() box.DialogResult = result)
+        Dim limit As DateTime = DateTime.Now.AddSeconds(10)
+        Do While Not box.IsDisposed AndAlso box.Visible AndAlso DateTime.Now < limit
+            Thread.Sleep(50)
+        Loop
+        Return text
+    End Function
+
+    ''' <summary>Waits for the program's UI thread to end (the main form closed).</summary>
+    Public Function Ended(Optional seconds As Integer = 30) As Boolean
+        Return uiThread.Join(seconds * 1000)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If uiThread.IsAlive Then
+            Try
+                Run(Sub()
+                        ' A closing that nothing may cancel or ask about.
+                        Main.GetType().GetField("intforcedTerm", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Main, 1)
+                        Main.Pnl_Menu.Left = 0
+                        Main.SBLbl_Status.Text = Nothing
+                        Main.Close()
+                    End Sub)
+            Catch ex As ObjectDisposedException
+            End Try
+            uiThread.Join(30000)
+        End If
+        If Directory.Exists(Card) Then Directory.Delete(Card, True)
+    End Sub
+End Class
