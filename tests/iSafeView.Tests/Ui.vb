@@ -13,9 +13,12 @@ Public NotInheritable Class Ui
     Public ReadOnly Card As String
     Private ReadOnly uiThread As Thread
 
-    ''' <summary>Writes a card (Nothing: no card) and starts the program on it.</summary>
-    Public Sub New(Optional options As SdCard.CardOptions = Nothing, Optional noCard As Boolean = False)
-        Card = Path.Combine(Path.GetTempPath(), "isafe-card-" & Guid.NewGuid().ToString("N")) & "/"
+    ''' <summary>
+    ''' Writes a card in a folder under <paramref name="under"/> (by default /dev/shm, a drive smaller
+    ''' than the program's) and starts the program on it; with noCard, without any card.
+    ''' </summary>
+    Public Sub New(Optional options As SdCard.CardOptions = Nothing, Optional noCard As Boolean = False, Optional under As String = "/dev/shm")
+        Card = Path.Combine(under, "isafe-card-" & Guid.NewGuid().ToString("N")) & "/"
         If Not noCard Then SdCard.Card.Write(Card, If(options, New SdCard.CardOptions))
         Environment.SetEnvironmentVariable("SDCARD_ROOT", If(noCard, Nothing, Card))
         Dim ready As New ManualResetEvent(False)
