@@ -13,6 +13,7 @@ fi
 
 dotnet build tests/iSafeView.Tests/iSafeView.Tests.vbproj -c Release -nologo -v q
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
-export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit
+export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit HOME="${TEST_HOME:-$(mktemp -d)}"
+mkdir -p "$HOME/Desktop"
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    tests/iSafeView.Tests/bin/Release/net48/iSafeView.Tests.dll -parallel none "$@"
+    tests/iSafeView.Tests/bin/Release/net48/iSafeView.Tests.dll -noshadow -parallel none "$@"

@@ -263,6 +263,9 @@ Friend Class FrmConfig
         Call PrSubDspCtrlClear()
 
         Me.RadioButton1.Select()
+        ' Windows' RadioButton clicks when the focus enters it, which shows the first page; Mono's
+        ' does not, and its PerformClick raises Click at once (Windows' waits until it can select).
+        Me.RadioButton1.PerformClick()
 
         Me.intStatus = 0
         Me.intCloseNo = 0

@@ -82,6 +82,18 @@ Public NotInheritable Class Ui
         Loop
     End Function
 
+    ''' <summary>The open form of that type (FrmID, FrmConfig, ...), or Nothing after the wait.</summary>
+    Public Shared Function OpenForm(Of T As Form)(Optional seconds As Integer = 30) As T
+        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                If TypeOf f Is T AndAlso f.Visible Then Return DirectCast(f, T)
+            Next
+            If DateTime.Now > limit Then Return Nothing
+            Thread.Sleep(100)
+        Loop
+    End Function
+
     Public Shared Function BoxText(box As Form) As String
         Return CStr(Member(box, "msgbox_text"))
     End Function
