@@ -469,9 +469,11 @@ Partial Public Class Frm_Main
                     End If
                     Dim intosFlg As System.OperatingSystem
                     intosFlg = System.Environment.OSVersion
-                    ' The generated page is navigated to only on NT version 6 or later. Earlier
-                    ' systems keep whatever page was already shown.
-                    If intosFlg.Platform = PlatformID.Win32NT Then
+                    ' The generated page is navigated to on NT version 6 or later and on Unix
+                    ' (Mono). Earlier systems keep whatever page was already shown.
+                    If intosFlg.Platform = PlatformID.Unix Then
+                        .Navigate(pPath)
+                    ElseIf intosFlg.Platform = PlatformID.Win32NT Then
                         'Win７対応
                         If intosFlg.Version.Major >= 6 Then
                             .Navigate(pPath)

@@ -3,15 +3,16 @@ Imports System.Threading
 Imports iSafeView
 
 ''' <summary>
-''' Runs the program's main form, its default instance, on a UI thread of its own as the program
-''' does, on a card written by the SD card stand-in, and answers the message boxes it shows.
+''' Runs the program's main form, its default instance, on a UI thread as the program does, on a
+''' card written by the SD card stand-in, and answers the message boxes it shows. All tests share one
+''' UI thread: Mono's X11 driver was seen to fail on windows of UI threads that had ended.
 ''' </summary>
 Public NotInheritable Class Ui
     Implements IDisposable
 
     Public Main As Frm_Main
     Public ReadOnly Card As String
-    Private ReadOnly uiThread As Thread
+    Private Shared pump As Control
 
     ''' <summary>
     ''' Writes a card in a folder under <paramref name="under"/> (by default /dev/shm, a drive smaller
@@ -21,16 +22,23 @@ Public NotInheritable Class Ui
         Card = Path.Combine(under, "isafe-card-" & Guid.NewGuid().ToString("N")) & "/"
         If Not noCard Then SdCard.Card.Write(Card, If(options, New SdCard.CardOptions))
         Environment.SetEnvironmentVariable("SDCARD_ROOT", If(noCard, Nothing, Card))
-        Dim ready As New ManualResetEvent(False)
-        uiThread = New Thread(Sub()
-                                  Main = iSafeView.My.MyProject.Forms.Frm_Main
-                                  ready.Set()
-                                  Application.Run(Main)
-                              End Sub)
-        uiThread.SetApartmentState(ApartmentState.STA)
-        uiThread.IsBackground = True
-        uiThread.Start()
-        ready.WaitOne()
+        If pump Is Nothing Then
+            Dim ready As New ManualResetEvent(False)
+            Dim uiThread As New Thread(Sub()
+                                           pump = New Control()
+                                           pump.CreateControl()
+                                           ready.Set()
+                                           Application.Run()
+                                       End Sub)
+            uiThread.SetApartmentState(ApartmentState.STA)
+            uiThread.IsBackground = True
+            uiThread.Start()
+            ready.WaitOne()
+        End If
+        pump.Invoke(Sub()
+                        Main = iSafeView.My.MyProject.Forms.Frm_Main
+                        Main.Show()
+                    End Sub)
     End Sub
 
     ''' <summary>Runs f on the UI thread and returns its result.</summary>
@@ -112,24 +120,26 @@ Public NotInheritable Class Ui
         Return text
     End Function
 
-    ''' <summary>Waits for the program's UI thread to end (the main form closed).</summary>
+    ''' <summary>Waits for the main form to close.</summary>
     Public Function Ended(Optional seconds As Integer = 30) As Boolean
-        Return uiThread.Join(seconds * 1000)
+        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do Until Main.IsDisposed
+            If DateTime.Now > limit Then Return False
+            Thread.Sleep(100)
+        Loop
+        Return True
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If uiThread.IsAlive Then
-            Try
-                Run(Sub()
-                        ' A closing that nothing may cancel or ask about.
-                        Main.GetType().GetField("intforcedTerm", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Main, 1)
-                        Main.Pnl_Menu.Left = 0
-                        Main.SBLbl_Status.Text = Nothing
-                        Main.Close()
-                    End Sub)
-            Catch ex As ObjectDisposedException
-            End Try
-            uiThread.Join(30000)
+        If Not Main.IsDisposed Then
+            Run(Sub()
+                    ' A closing that nothing may cancel or ask about.
+                    Main.GetType().GetField("intforcedTerm", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Main, 1)
+                    Main.Pnl_Menu.Left = 0
+                    Main.SBLbl_Status.Text = Nothing
+                    Main.Close()
+                End Sub)
+            Ended()
         End If
         If Directory.Exists(Card) Then Directory.Delete(Card, True)
     End Sub
