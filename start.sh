@@ -15,4 +15,5 @@ export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit
 if [ -n "${DISPLAY:-}" ]; then
     exec mono src/bin/Release/net48/iSafeView.exe
 fi
-exec xvfb-run -a -s "-screen 0 1280x1024x24" mono src/bin/Release/net48/iSafeView.exe
+# openbox gives the window its title bar and close box.
+exec xvfb-run -a -s "-screen 0 1280x1024x24" bash -c 'openbox >/dev/null 2>&1 & sleep 1; exec mono src/bin/Release/net48/iSafeView.exe'
