@@ -5,10 +5,14 @@ set -euo pipefail
 cd "$(dirname "$0")"
 
 pkgs="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-webbrowser4.0-cil
-      libmono-i18n4.0-all libmono-system-xml-linq4.0-cil libgdiplus xvfb xauth openbox fonts-ipafont-gothic gcc libc6-dev"
+      libmono-i18n4.0-all libmono-system-xml-linq4.0-cil libgdiplus xvfb xauth openbox fonts-ipafont-gothic locales gcc libc6-dev"
 if ! dpkg -s $pkgs >/dev/null 2>&1; then
     apt-get update -qq
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $pkgs >/dev/null
+fi
+if ! locale -a | grep -qx ja_JP.utf8; then
+    sed -i 's/^# *\(ja_JP.UTF-8 UTF-8\)/\1/' /etc/locale.gen
+    locale-gen >/dev/null
 fi
 
 dotnet build tests/iSafeView.Tests/iSafeView.Tests.vbproj -c Release -nologo -v q

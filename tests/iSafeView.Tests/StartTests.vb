@@ -76,26 +76,16 @@ Public Class StartTests
         End Using
     End Sub
 
-    Private Shared Sub Enter(frm As FrmID, digits As String)
-        frm.Invoke(Sub()
-                       Dim boxes() As TextBox = {frm.TextBox1, frm.TextBox2, frm.TextBox3, frm.TextBox4}
-                       For i As Integer = 0 To 3
-                           boxes(i).Text = digits(i)
-                       Next
-                       frm.Btn_OK.PerformClick()
-                   End Sub)
-    End Sub
-
     <Fact>
     Public Sub Password_WrongDigitsClearTheBoxes_RightDigitsGoOn()
         Using ui As New Ui(New SdCard.CardOptions With {.Password = "1234"})
             Dim frm As FrmID = Ui.OpenForm(Of FrmID)()
             Assert.NotNull(frm)
             Assert.Equal("*"c, frm.Invoke(Function() frm.TextBox1.PasswordChar))
-            Enter(frm, "1243")
+            Ui.EnterPassword(frm, "1243")
             Assert.Equal("", frm.Invoke(Function() frm.TextBox1.Text & frm.TextBox4.Text))
             Assert.Equal(1, mdlAvi.intPWNGCnt)
-            Enter(frm, "1234")
+            Ui.EnterPassword(frm, "1234")
             WaitMenu(ui)
             Assert.True(mdlAvi.SetUp_PW.blnPwInOK)
             Assert.NotNull(ui.Run(Function() ui.Main.PictureBox1.Image))
@@ -107,10 +97,10 @@ Public Class StartTests
         Using ui As New Ui(New SdCard.CardOptions With {.Password = "1234"})
             Dim frm As FrmID = Ui.OpenForm(Of FrmID)()
             For i As Integer = 1 To 9
-                Enter(frm, "0000")
+                Ui.EnterPassword(frm, "0000")
             Next
             Assert.Equal(9, mdlAvi.intPWNGCnt)
-            frm.BeginInvoke(Sub() Enter(frm, "0000"))
+            frm.BeginInvoke(Sub() Ui.EnterPassword(frm, "0000"))
             Ui.Answer("録画したデータを消去し、パスワードを解除しますか", DialogResult.Yes)
             Ui.Answer("パスワードクリア設定を保存しますか", DialogResult.Yes)
             Ui.Answer("書き込みが終了しました", DialogResult.OK)

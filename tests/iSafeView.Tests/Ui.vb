@@ -102,6 +102,17 @@ Public NotInheritable Class Ui
         Loop
     End Function
 
+    ''' <summary>Types the four digits into FrmID and presses OK.</summary>
+    Public Shared Sub EnterPassword(frm As FrmID, digits As String)
+        frm.Invoke(Sub()
+                       Dim boxes() As TextBox = {frm.TextBox1, frm.TextBox2, frm.TextBox3, frm.TextBox4}
+                       For i As Integer = 0 To 3
+                           boxes(i).Text = digits(i)
+                       Next
+                       frm.Btn_OK.PerformClick()
+                   End Sub)
+    End Sub
+
     Public Shared Function BoxText(box As Form) As String
         Return CStr(Member(box, "msgbox_text"))
     End Function
