@@ -143,6 +143,10 @@ Public NotInheritable Class Ui
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Main.IsDisposed Then
+            ' A conversion left running would go on changing the next test's recording state, which
+            ' the program keeps in its module; the program itself ends with its form.
+            Run(Sub() If Main.BgWorker1.IsBusy Then Main.BgWorker1.CancelAsync())
+            WaitFor(Function() Not Main.BgWorker1.IsBusy, 60, "the conversion to stop")
             Run(Sub()
                     ' A closing that nothing may cancel or ask about.
                     Main.GetType().GetField("intforcedTerm", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Main, 1)
