@@ -203,7 +203,7 @@ Partial Class FrmConfig
         Me.lblSet07.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet07.Location = New System.Drawing.Point(170, 294)
         Me.lblSet07.Name = "lblSet07"
-        Me.lblSet07.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet07.Size = New System.Drawing.Size(72, 23)
         Me.lblSet07.TabIndex = 25
         Me.lblSet07.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -213,7 +213,7 @@ Partial Class FrmConfig
         Me.lblSet06.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet06.Location = New System.Drawing.Point(170, 252)
         Me.lblSet06.Name = "lblSet06"
-        Me.lblSet06.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet06.Size = New System.Drawing.Size(72, 23)
         Me.lblSet06.TabIndex = 24
         Me.lblSet06.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -223,7 +223,7 @@ Partial Class FrmConfig
         Me.lblSet05.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet05.Location = New System.Drawing.Point(170, 210)
         Me.lblSet05.Name = "lblSet05"
-        Me.lblSet05.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet05.Size = New System.Drawing.Size(72, 23)
         Me.lblSet05.TabIndex = 23
         Me.lblSet05.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -233,7 +233,7 @@ Partial Class FrmConfig
         Me.lblSet04.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet04.Location = New System.Drawing.Point(170, 168)
         Me.lblSet04.Name = "lblSet04"
-        Me.lblSet04.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet04.Size = New System.Drawing.Size(72, 23)
         Me.lblSet04.TabIndex = 22
         Me.lblSet04.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -243,7 +243,7 @@ Partial Class FrmConfig
         Me.lblSet03.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet03.Location = New System.Drawing.Point(170, 124)
         Me.lblSet03.Name = "lblSet03"
-        Me.lblSet03.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet03.Size = New System.Drawing.Size(72, 23)
         Me.lblSet03.TabIndex = 21
         Me.lblSet03.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -253,7 +253,7 @@ Partial Class FrmConfig
         Me.lblSet02.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet02.Location = New System.Drawing.Point(170, 80)
         Me.lblSet02.Name = "lblSet02"
-        Me.lblSet02.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet02.Size = New System.Drawing.Size(72, 23)
         Me.lblSet02.TabIndex = 20
         Me.lblSet02.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -263,7 +263,7 @@ Partial Class FrmConfig
         Me.lblSet01.ForeColor = System.Drawing.Color.WhiteSmoke
         Me.lblSet01.Location = New System.Drawing.Point(170, 38)
         Me.lblSet01.Name = "lblSet01"
-        Me.lblSet01.Size = New System.Drawing.Size(72, 19)
+        Me.lblSet01.Size = New System.Drawing.Size(72, 23)
         Me.lblSet01.TabIndex = 19
         Me.lblSet01.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '

@@ -16,6 +16,15 @@ Public Class SettingsTests
         Return CType(cfg.Invoke(Function() {cfg.lblSet01, cfg.lblSet02, cfg.lblSet03, cfg.lblSet04, cfg.lblSet05, cfg.lblSet06, cfg.lblSet07}.Select(Function(l) l.Text).ToArray()), String())
     End Function
 
+    ''' <summary>Whether the label draws its text: Mono's draws nothing when it is shorter than a line.</summary>
+    Private Shared Function DrawsText(l As Label) As Boolean
+        Using image As New Bitmap(l.Width, l.Height)
+            l.DrawToBitmap(image, New Rectangle(Point.Empty, l.Size))
+            Dim back As Integer = image.GetPixel(0, 0).ToArgb()
+            Return Enumerable.Range(0, l.Width * l.Height).Any(Function(i) image.GetPixel(i Mod l.Width, i \ l.Width).ToArgb() <> back)
+        End Using
+    End Function
+
     Private Shared Function Setup(ui As Ui) As Byte()
         Return File.ReadAllBytes(ui.Card & "setup.dat")
     End Function
@@ -30,6 +39,7 @@ Public Class SettingsTests
         Using ui As New Ui()
             Dim cfg As FrmConfig = OpenSettings(ui)
             Assert.Equal({"ON", "0.4 G", "ノーマル", "ON", "5", "オート", "ON"}, Texts(cfg))
+            Assert.True(CBool(cfg.Invoke(Function() {cfg.lblSet01, cfg.lblSet02, cfg.lblSet03, cfg.lblSet04, cfg.lblSet05, cfg.lblSet06, cfg.lblSet07}.All(AddressOf DrawsText))), "the current values are not drawn")
             Assert.Equal("ON", cfg.Invoke(Function() cfg.butSet01.Text))
             cfg.Invoke(Sub() cfg.butSet01.PerformClick())
             Assert.Equal("OFF", cfg.Invoke(Function() cfg.butSet01.Text))
