@@ -19,5 +19,8 @@ dotnet build tests/iSafeView.Tests/iSafeView.Tests.vbproj -c Release -nologo -v 
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit HOME="${TEST_HOME:-$(mktemp -d)}"
 mkdir -p "$HOME/Desktop"
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+# openbox runs as under start.sh; the tests begin once it has started (its --startup command ran).
+xvfb-run -a -s "-screen 0 1280x1024x24" bash -c 'ready=$(mktemp -u); openbox --startup "touch $ready" >/dev/null 2>&1 &
+    until [ -e "$ready" ]; do sleep 0.1; done; rm "$ready"; exec mono "$@"' openbox \
+    "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
     tests/iSafeView.Tests/bin/Release/net48/iSafeView.Tests.dll -noshadow -parallel none "$@"

@@ -1643,6 +1643,9 @@ Friend Class FrmConfig
         Me.bytSetUp_Update(6) = &H55
         Me.intCloseNo = 3
         Me.Close()
+        ' Mono ignores Close while another modal form (FrmID) is the active one; the closing, which
+        ' asks and writes, then runs here. Where Close ran, the form is disposed.
+        If Not Me.IsDisposed Then Me.OnFormClosing(New FormClosingEventArgs(CloseReason.UserClosing, False))
     End Sub
 
     Private Sub PrSubSetRandomVal(ByRef pbytSet() As Byte)
