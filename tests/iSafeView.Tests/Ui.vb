@@ -78,28 +78,30 @@ Public NotInheritable Class Ui
         Loop
     End Sub
 
-    ''' <summary>The message box shown now: its caption and text, or Nothing after the wait.</summary>
-    Public Shared Function OpenBox(Optional seconds As Integer = 30) As Form
+    ''' <summary>
+    ''' The newest open form that fits, once it has been loaded and shown and is the active window, as
+    ''' when the user acts on it, or Nothing after the wait. Mono makes a form Visible before its Load
+    ''' runs, raises Shown (shown_raised) after Load, and ignores a Close while another modal form is
+    ''' the active one.
+    ''' </summary>
+    Public Shared Function OpenForm(fits As Func(Of Form, Boolean), Optional seconds As Integer = 30) As Form
+        Dim shown As FieldInfo = GetType(Form).GetField("shown_raised", BindingFlags.Instance Or BindingFlags.NonPublic)
         Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
         Do
-            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then Return f
-            Next
-            If DateTime.Now > limit Then Return Nothing
+            Dim found As Form = CType(pump.Invoke(Function() Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) fits(f) AndAlso CBool(shown.GetValue(f)) AndAlso Form.ActiveForm Is f)), Form)
+            If found IsNot Nothing OrElse DateTime.Now > limit Then Return found
             Thread.Sleep(100)
         Loop
     End Function
 
+    ''' <summary>The message box shown now, or Nothing after the wait.</summary>
+    Public Shared Function OpenBox(Optional seconds As Integer = 30) As Form
+        Return OpenForm(Function(f) f.GetType().Name = "MessageBoxForm", seconds)
+    End Function
+
     ''' <summary>The open form of that type (FrmID, FrmConfig, ...), or Nothing after the wait.</summary>
     Public Shared Function OpenForm(Of T As Form)(Optional seconds As Integer = 30) As T
-        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
-        Do
-            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If TypeOf f Is T AndAlso f.Visible Then Return DirectCast(f, T)
-            Next
-            If DateTime.Now > limit Then Return Nothing
-            Thread.Sleep(100)
-        Loop
+        Return DirectCast(OpenForm(Function(f) TypeOf f Is T, seconds), T)
     End Function
 
     ''' <summary>Types the four digits into FrmID and presses OK.</summary>
@@ -142,6 +144,15 @@ Public NotInheritable Class Ui
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' A failed test may leave dialogs and boxes open, and the main form does not close under
+        ' them: each is cancelled, the newest first, before the card goes.
+        Dim limit As DateTime = DateTime.Now.AddSeconds(60)
+        Do
+            Dim dialog As Form = CType(pump.Invoke(Function() Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)), Form)
+            If dialog Is Nothing OrElse DateTime.Now > limit Then Exit Do
+            pump.Invoke(Sub() If dialog.Modal Then dialog.DialogResult = DialogResult.Cancel)
+            Thread.Sleep(100)
+        Loop
         If Not Main.IsDisposed Then
             ' A conversion left running would go on changing the next test's recording state, which
             ' the program keeps in its module; the program itself ends with its form.
