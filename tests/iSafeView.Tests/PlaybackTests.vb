@@ -38,16 +38,9 @@ Public Class PlaybackTests
 
     ''' <summary>Answers the folder dialog of an export with OK: it keeps the desktop it starts on.</summary>
     Private Shared Sub ChooseDesktop()
-        Dim limit As DateTime = DateTime.Now.AddSeconds(30)
-        Do
-            Dim dlg As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "フォルダを指定してください。" OrElse f.GetType().Name = "DialogForm" AndAlso f.Visible)
-            If dlg IsNot Nothing Then
-                dlg.Invoke(Sub() dlg.DialogResult = DialogResult.OK)
-                Return
-            End If
-            Assert.True(DateTime.Now < limit, "no folder dialog")
-            Thread.Sleep(100)
-        Loop
+        Dim dlg As Form = Ui.OpenForm(Function(f) f.Text = "フォルダを指定してください。" OrElse f.GetType().Name = "DialogForm")
+        Assert.True(dlg IsNot Nothing, "no folder dialog")
+        dlg.Invoke(Sub() dlg.DialogResult = DialogResult.OK)
     End Sub
 
     <Fact>
