@@ -12,8 +12,13 @@ Public Class SettingsTests
         Return cfg
     End Function
 
+    ''' <summary>The current-value column (現設定値).</summary>
+    Private Shared Function CurrentValues(cfg As FrmConfig) As Label()
+        Return {cfg.lblSet01, cfg.lblSet02, cfg.lblSet03, cfg.lblSet04, cfg.lblSet05, cfg.lblSet06, cfg.lblSet07}
+    End Function
+
     Private Shared Function Texts(cfg As FrmConfig) As String()
-        Return CType(cfg.Invoke(Function() {cfg.lblSet01, cfg.lblSet02, cfg.lblSet03, cfg.lblSet04, cfg.lblSet05, cfg.lblSet06, cfg.lblSet07}.Select(Function(l) l.Text).ToArray()), String())
+        Return CType(cfg.Invoke(Function() CurrentValues(cfg).Select(Function(l) l.Text).ToArray()), String())
     End Function
 
     ''' <summary>Whether the label draws its text: Mono's draws nothing when it is shorter than a line.</summary>
@@ -39,7 +44,7 @@ Public Class SettingsTests
         Using ui As New Ui()
             Dim cfg As FrmConfig = OpenSettings(ui)
             Assert.Equal({"ON", "0.4 G", "ノーマル", "ON", "5", "オート", "ON"}, Texts(cfg))
-            Assert.True(CBool(cfg.Invoke(Function() {cfg.lblSet01, cfg.lblSet02, cfg.lblSet03, cfg.lblSet04, cfg.lblSet05, cfg.lblSet06, cfg.lblSet07}.All(AddressOf DrawsText))), "the current values are not drawn")
+            Assert.True(CBool(cfg.Invoke(Function() CurrentValues(cfg).All(AddressOf DrawsText))), "the current values are not drawn")
             Assert.Equal("ON", cfg.Invoke(Function() cfg.butSet01.Text))
             cfg.Invoke(Sub() cfg.butSet01.PerformClick())
             Assert.Equal("OFF", cfg.Invoke(Function() cfg.butSet01.Text))
