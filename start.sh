@@ -11,7 +11,7 @@ rm -rf "$SDCARD_ROOT"
 mono stubs/SdCard/bin/Release/net48/SdCard.exe "$SDCARD_ROOT" "$@"
 mkdir -p "$HOME/Desktop"
 
-export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit
+export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit FONTCONFIG_FILE="$PWD/fonts.conf"
 if [ -n "${DISPLAY:-}" ]; then
     exec mono src/bin/Release/net48/iSafeView.exe
 fi

@@ -17,7 +17,7 @@ fi
 
 dotnet build tests/iSafeView.Tests/iSafeView.Tests.vbproj -c Release -nologo -v q
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
-export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit HOME="${TEST_HOME:-$(mktemp -d)}"
+export MONO_IOMAP=all LANG=ja_JP.UTF-8 MONO_BROWSER_ENGINE=webkit FONTCONFIG_FILE="$PWD/fonts.conf" HOME="${TEST_HOME:-$(mktemp -d)}"
 mkdir -p "$HOME/Desktop"
 # openbox runs as under start.sh; the tests begin once it has started (its --startup command ran).
 xvfb-run -a -s "-screen 0 1280x1024x24" bash -c 'ready=$(mktemp -u); openbox --startup "touch $ready" >/dev/null 2>&1 &

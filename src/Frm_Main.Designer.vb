@@ -572,7 +572,7 @@ Partial Class Frm_Main
         Me.lblRecMode.BackColor = System.Drawing.Color.Transparent
         Me.lblRecMode.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.lblRecMode.ForeColor = System.Drawing.Color.White
-        Me.lblRecMode.Location = New System.Drawing.Point(204, 50)
+        Me.lblRecMode.Location = New System.Drawing.Point(204, 40)
         Me.lblRecMode.Name = "lblRecMode"
         Me.lblRecMode.Size = New System.Drawing.Size(57, 16)
         Me.lblRecMode.TabIndex = 23
@@ -649,7 +649,7 @@ Partial Class Frm_Main
         Me.LblDsp.BackColor = System.Drawing.Color.Transparent
         Me.LblDsp.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.LblDsp.ForeColor = System.Drawing.Color.White
-        Me.LblDsp.Location = New System.Drawing.Point(10, 50)
+        Me.LblDsp.Location = New System.Drawing.Point(10, 40)
         Me.LblDsp.Name = "LblDsp"
         Me.LblDsp.Size = New System.Drawing.Size(38, 16)
         Me.LblDsp.TabIndex = 16

@@ -28,6 +28,12 @@ Public Class PlaybackTests
         Return ui.Run(Function() Graph(ui).CurrentPosition)
     End Function
 
+    ''' <summary>Where, in PnlDsp, the bottom of LblDsp's line n (1-based) falls.</summary>
+    Private Shared Function LineBottom(m As Frm_Main, n As Integer) As Integer
+        Dim lines() As String = m.LblDsp.Text.Split({vbCrLf}, StringSplitOptions.None)
+        Return m.LblDsp.Top + TextRenderer.MeasureText(String.Join(vbCrLf, lines, 0, n), m.LblDsp.Font).Height
+    End Function
+
     Private Shared Function SavePath() As String
         Return mdlAvi.Sys.MkAvi.strSavePath.Replace("\", "/")
     End Function
@@ -80,6 +86,12 @@ Public Class PlaybackTests
                        Assert.Equal("ノーマル", m.lblRecMode.Text)
                        Assert.True(m.PicBrk.Visible And m.PicLev_X.Visible And m.PicLev_Z.Visible)
                        Assert.False(m.PicSpeak.Visible)
+                       ' X, Y and Z, lines 7 to 9, beside their bars and inside the panel.
+                       For Each line As Integer In {7, 8, 9}
+                           Dim bar As PictureBox = {m.PicLev_X, m.PicLev_Y, m.PicLev_Z}(line - 7)
+                           Assert.InRange(bar.Top + bar.Height \ 2, LineBottom(m, line - 1), LineBottom(m, line))
+                       Next
+                       Assert.True(LineBottom(m, 9) <= m.PnlDsp.Height, "the Z line is cut")
                    End Sub)
 
             ' The graph: frame, position line and the shock mark ("Ｇ" in orange-red below the grid).

@@ -30,6 +30,11 @@ Public Class SettingsTests
         End Using
     End Function
 
+    ''' <summary>Whether the label draws its text whole: not cut by its own width or its form's edge.</summary>
+    Private Shared Function ShowsWhole(l As Label) As Boolean
+        Return DrawsText(l) AndAlso l.Left + l.PreferredWidth <= Math.Min(l.Right, l.Parent.ClientSize.Width)
+    End Function
+
     Private Shared Function Setup(ui As Ui) As Byte()
         Return File.ReadAllBytes(ui.Card & "setup.dat")
     End Function
@@ -44,7 +49,7 @@ Public Class SettingsTests
         Using ui As New Ui()
             Dim cfg As FrmConfig = OpenSettings(ui)
             Assert.Equal({"ON", "0.4 G", "ノーマル", "ON", "5", "オート", "ON"}, Texts(cfg))
-            Assert.True(CBool(cfg.Invoke(Function() CurrentValues(cfg).All(AddressOf DrawsText))), "the current values are not drawn")
+            Assert.True(CBool(cfg.Invoke(Function() CurrentValues(cfg).All(AddressOf ShowsWhole))), "the current values are not drawn whole")
             Assert.Equal("ON", cfg.Invoke(Function() cfg.butSet01.Text))
             cfg.Invoke(Sub() cfg.butSet01.PerformClick())
             Assert.Equal("OFF", cfg.Invoke(Function() cfg.butSet01.Text))
@@ -53,6 +58,7 @@ Public Class SettingsTests
             Assert.Equal({"3000km", "1234", " 4月"}, Texts(cfg).Take(3).ToArray())
             cfg.Invoke(Sub() cfg.RadioButton3.PerformClick())
             Assert.Equal({"アラーム", "ON", " 60km/h", "エコ 1"}, Texts(cfg).Take(4).ToArray())
+            Assert.True(CBool(cfg.Invoke(Function() CurrentValues(cfg).Take(4).Append(cfg.lblComment).All(AddressOf ShowsWhole))), "the drive-support page is cut")
 
             cfg.BeginInvoke(Sub() cfg.Btn_Close.PerformClick())
             Ui.Answer("設定を変更しますか", DialogResult.Yes)
