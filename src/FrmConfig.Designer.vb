@@ -261,9 +261,9 @@ Partial Class FrmConfig
         '
         Me.lblSet01.Font = New System.Drawing.Font("MS UI Gothic", 14.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.lblSet01.ForeColor = System.Drawing.Color.WhiteSmoke
-        Me.lblSet01.Location = New System.Drawing.Point(170, 38)
+        Me.lblSet01.Location = New System.Drawing.Point(166, 38)
         Me.lblSet01.Name = "lblSet01"
-        Me.lblSet01.Size = New System.Drawing.Size(72, 23)
+        Me.lblSet01.Size = New System.Drawing.Size(80, 23)
         Me.lblSet01.TabIndex = 19
         Me.lblSet01.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '

@@ -56,6 +56,7 @@ Public Class SettingsTests
 
             cfg.Invoke(Sub() cfg.RadioButton2.PerformClick())
             Assert.Equal({"3000km", "1234", " 4月"}, Texts(cfg).Take(3).ToArray())
+            Assert.True(CBool(cfg.Invoke(Function() CurrentValues(cfg).Take(3).All(AddressOf ShowsWhole))), "the maintenance page is cut")
             cfg.Invoke(Sub() cfg.RadioButton3.PerformClick())
             Assert.Equal({"アラーム", "ON", " 60km/h", "エコ 1"}, Texts(cfg).Take(4).ToArray())
             Assert.True(CBool(cfg.Invoke(Function() CurrentValues(cfg).Take(4).Append(cfg.lblComment).All(AddressOf ShowsWhole))), "the drive-support page is cut")

@@ -150,7 +150,7 @@ Public NotInheritable Class Ui
         Do
             Dim dialog As Form = CType(pump.Invoke(Function() Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)), Form)
             If dialog Is Nothing OrElse DateTime.Now > limit Then Exit Do
-            pump.Invoke(Sub() If dialog.Modal Then dialog.DialogResult = DialogResult.Cancel)
+            pump.BeginInvoke(Sub() If dialog.Modal Then dialog.DialogResult = DialogResult.Cancel)
             Thread.Sleep(100)
         Loop
         If Not Main.IsDisposed Then
