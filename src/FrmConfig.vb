@@ -107,7 +107,7 @@ Friend Class FrmConfig
                                 Exit For
                             Case True
                                 If ii >= 478 Then
-                                    If bytSetUp_Update(DEF_UOF_PCDCLR) = &H55 And bytSetUp_Update(DEF_UOF_PCINIT) = 0 Then
+                                    If bytSetUp_Update(DEF_UOF_PCDCLR) = &H55 Then
                                         Exit For
                                     Else
                                         Exit Sub 'キャンセルされた場合は処理終了
@@ -147,7 +147,7 @@ Friend Class FrmConfig
                                             "書込み完了", MessageBoxButtons.OK, MessageBoxIcon.None)
                         Else
 
-                            If PrFncWriteSetupData_DeskTop(bytSetUp_NorW, bytSetUp_Update) = True Then
+                            If PrFncWriteSetupData_DeskTop(bytSetUp_Update2, bytSetUp_Update) = True Then
 
                                 MessageBox.Show("設定の保存ができませんでした。" & vbCrLf & vbCrLf & _
                                                      "SDカードにアクセスできないため、" & vbCrLf & _
@@ -1191,7 +1191,7 @@ Friend Class FrmConfig
         Catch ex As Exception
             ReDim bytGetDat(512)
             PrFncReadSetupData = bytGetDat
-            End
+            Exit Function
 
         End Try
     End Function
@@ -1280,17 +1280,20 @@ Friend Class FrmConfig
         Dim FnFullName As String = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\setup.dat"
         Dim FnAttB As FileAttributes
 
-        If File.Exists(FnFullName) Then
-            FnAttB = File.GetAttributes(FnFullName)
+        Try
+            If File.Exists(FnFullName) Then
+                FnAttB = File.GetAttributes(FnFullName)
 
-            FnAttB = FnAttB And Not FileAttributes.ReadOnly
+                FnAttB = FnAttB And Not FileAttributes.ReadOnly
+                File.SetAttributes(FnFullName, FnAttB)
+            End If
+            File.WriteAllBytes(FnFullName, bytCData)
+            FnAttB = File.GetAttributes(FnFullName)
+            FnAttB = FnAttB Or FileAttributes.ReadOnly
             File.SetAttributes(FnFullName, FnAttB)
-        End If
-        File.WriteAllBytes(FnFullName, bytCData)
-        FnAttB = File.GetAttributes(FnFullName)
-        FnAttB = FnAttB Or FileAttributes.ReadOnly
-        File.SetAttributes(FnFullName, FnAttB)
-        blnOKNG = True
+            blnOKNG = True
+        Catch
+        End Try
 
         Return blnOKNG
 

@@ -108,7 +108,7 @@ Public Class FrmID
 
         ' OK does nothing until all four boxes hold a digit, so CByte below always gets one.
         For i = 0 To 3
-            If TextBoxs(i).Text = Nothing Then Exit Sub
+            If Not TextBoxs(i).Text Like "[0-9]" Then Exit Sub
         Next
 
         If SetUp_PW_Set.PassKey <> &HFFFFUL Then

@@ -5,7 +5,7 @@ Partial Public Class Frm_Main
     Private Sub Frm_Main_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles Me.KeyPress
         ' Esc (0x1B) closes the form through Close, so every check in FormClosing still applies,
         ' including the exit confirmation.
-        If CByte(AscW(e.KeyChar)) = &H1B Then
+        If AscW(e.KeyChar) = &H1B Then
             Me.Close()
         End If
     End Sub

@@ -670,9 +670,8 @@ Partial Public Class Frm_Main
                 Else
                     TmpInt2 = CInt(mstrFileName) + 7
                 End If
-                ' Name is day, hour and minute only, so two exports to the same folder within one
-                ' minute get the same name.
-                filename = String.Format("{0:ddHHmm}", Now)
+                ' Named by date and time to the second, as the JPEG and CSV exports are.
+                filename = String.Format("{0:yyMMdd_HHmmss}", Now)
                 '選択したフォルダの完全パスを取得する
                 Str1 = eachFolderBrowserDialog.SelectedPath & "\"
                 PuSubMkAvi_Export(Str1, filename & ".avi", TmpInt1, TmpInt2)

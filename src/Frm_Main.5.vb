@@ -836,5 +836,10 @@ Partial Public Class Frm_Main
     '***********************************************************************
     Private Sub BgWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BgWorker1.RunWorkerCompleted
         Debug.Print("BG終了！！")
+        If e.Error IsNot Nothing Then
+            PicWait.Visible = False
+            SBLbl_Status.ForeColor = System.Drawing.Color.WhiteSmoke
+            MessageBox.Show("データを作成できません。" & vbCrLf & e.Error.Message)
+        End If
     End Sub
 End Class

@@ -65,15 +65,17 @@ Partial Public Class Frm_Main
             ' DbDurat is indexed by the track number parsed from mstrFileName, not from Filename,
             ' so mstrFileName must hold a numeric string. The array must already reach that index,
             ' or the exception lands in the catch below. A duration is stored only once per track,
-            ' and only when nonzero. The array then grows by one so the next track's slot exists
-            ' and holds 0. For example, track "2" lasting 30.5 s stores DbDurat(2) = 30.5 and
-            ' leaves four slots, with DbDurat(3) = 0.
+            ' and only when nonzero. If the array ends at this track, it then grows by one so the
+            ' next track's slot exists and holds 0; it never shrinks. For example, track "2"
+            ' lasting 30.5 s stores DbDurat(2) = 30.5 and leaves four slots, with DbDurat(3) = 0.
             flg = DbDurat(CInt(mstrFileName)) = 0
             If flg Then
                 If pGrp.Duration <> 0 Then
                     DbDurat(CInt(mstrFileName)) = pGrp.Duration
-                    ReDim Preserve DbDurat(CInt(mstrFileName) + 1)
-                    DbDurat(CInt(mstrFileName) + 1) = 0
+                    If UBound(DbDurat) <= CInt(mstrFileName) Then
+                        ReDim Preserve DbDurat(CInt(mstrFileName) + 1)
+                        DbDurat(CInt(mstrFileName) + 1) = 0
+                    End If
                 End If
             End If
             mEventCancel = False

@@ -339,6 +339,7 @@ Partial Public Class Frm_Main
         nBmp.Save(pstrFilePath, Imaging.ImageFormat.Jpeg)
 
         pBmp.Dispose()
+        Marshal.FreeHGlobal(img)
         nBmp.Dispose()
         pBmp = Nothing
         nBmp = Nothing
@@ -730,15 +731,14 @@ Partial Public Class Frm_Main
 
         Dim FncReturn As Boolean = False
         strPath = Sys.strRootDir + CStr(Int(pFNo / POSITIONBIAS)) + "\" + CStr(Int(pFNo Mod 100)) + ".dat"
-        ' Any open or read failure runs End and terminates the application, so a missing file
-        ' never yields False.
+        ' Any open or read failure, such as a missing file, yields False.
         Try
             fStrm = New FileStream(strPath, FileMode.Open, FileAccess.Read)
             ReDim bytAVIHda(512)
             fStrm.Read(bytAVIHda, 0, bytAVIHda.Length)
             fStrm.Close()
         Catch ex
-            End
+            Exit Function
         End Try
 
         If Not ((BitConverter.ToUInt32(bytAVIHda, 0) And &H80) = &H80) Then

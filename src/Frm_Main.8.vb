@@ -42,15 +42,16 @@ Partial Public Class Frm_Main
         intAllDataClear = 0
 
         Try
-            ' Any read failure ends the whole program.
+            ' Any read failure returns False.
             bytData = File.ReadAllBytes(Sys.strRootDir & "setup.dat")
         Catch ex As Exception
-            End
+            Exit Function
         End Try
 
         ' The file must hold at least 1024 bytes, two 512-byte blocks each checked by bit 7 of its
-        ' first word, the marker at offset 504 and the sum at offset 508. A shorter file throws
-        ' here.
+        ' first word, the marker at offset 504 and the sum at offset 508. A shorter file returns
+        ' False here.
+        If bytData.Length < 1024 Then Exit Function
         If (BitConverter.ToUInt32(bytData, 0) And 128) <> 128 Then
             GoTo ExitFunc
         End If

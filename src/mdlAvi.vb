@@ -706,7 +706,7 @@ Module mdlAvi
 
             End If
         Catch ex As Exception
-            End
+            Throw
         End Try
 
         bytData = Nothing
@@ -731,7 +731,7 @@ Module mdlAvi
             Try
                 bytData = IO.File.ReadAllBytes(strPath00)
             Catch ex As Exception
-                End
+                Throw
             End Try
 
             If PrFncSetHeader(bytData, bytAvi) = -1 Then
@@ -770,7 +770,7 @@ Module mdlAvi
         If (DEF_AVI_FILE_SIZE - 1) > (intAvi_Next_Offset + intIdx_Next_Offset) Then
             Dim bytTmp() As Byte
             ReDim bytTmp(((intAvi_Next_Offset + intIdx_Next_Offset) - 1))
-            Buffer.BlockCopy(bytAvi, 0, bytTmp, 0, (intAvi_Next_Offset + intIdx_Next_Offset) - 1)
+            Buffer.BlockCopy(bytAvi, 0, bytTmp, 0, intAvi_Next_Offset + intIdx_Next_Offset)
             bytAvi = bytTmp
             bytTmp = Nothing
             bytTmp = Nothing

@@ -87,6 +87,8 @@ Public Class CardCheckRuleTests
                 File.WriteAllBytes(last, broken)
                 Assert.Equal(-1, pick(sys, bak))
             Next
+            File.Delete(last)                                                            ' a header gone
+            Assert.Equal(-1, pick(sys, bak))
             ' the highest number checked is the Int32 at 8 when the UInt32 at 12 is 0, else the one at 4
             Assert.Equal(0, pick(Altered(sys, Sub(b) b(8) = 2, seal), bak))
             Assert.Equal(-1, pick(Altered(sys, Sub(b) Poke(b, 8, 2, 12, 1), seal), bak))
@@ -143,6 +145,8 @@ Public Class CardCheckRuleTests
             Assert.False(check(Sub(b) b(512) = &H7F, -1, K, 0))
             Assert.False(check(Sub(b) b(1016) = b(1016) Xor CByte(1), -1, K, 0))
             Assert.False(check(Nothing, 1020, K, 0))
+            File.Delete(c.Root & "setup.dat")                                           ' the file gone
+            Assert.False(CBool(RuleCard.Invoke(f, "PrFncIniChkSetupData", 0, K)))
         End Using
     End Sub
 

@@ -67,6 +67,18 @@ Public Class PlaybackTests
             Assert.False(ui.Run(Function() ui.Main.BgWorker1.IsBusy))
             WaitPlaying(ui)
             Assert.Equal(4.0, ui.Run(Function() Graph(ui).Duration), 3)
+
+            ' the card's recordings gone before another is opened: the conversion says so, and the menu comes back
+            ui.WaitFor(Function() ui.Main.Btn_Menu.ImageKey = "Menu.png" AndAlso ui.Main.SBLbl_Status.ForeColor <> Color.Red, 30, "the menu button")
+            ui.Run(Sub() ui.Main.Btn_Menu.PerformClick())
+            For Each f As String In Directory.GetFiles(ui.Card & "0", "*.dat")
+                File.Delete(f)
+            Next
+            ui.Calls("PictBoxs_Click", ui.Run(Function() ui.Main.PictureBox2), EventArgs.Empty)
+            Ui.Answer("データを作成できません", DialogResult.OK)
+            ui.WaitFor(Function() Not ui.Main.PicWait.Visible AndAlso ui.Main.SBLbl_Status.ForeColor <> Color.Red, 10, "the wait image to go")
+            ui.Run(Sub() ui.Main.Btn_Menu.PerformClick())
+            Assert.Equal(0, ui.Run(Function() ui.Main.Pnl_Menu.Left))
         End Using
     End Sub
 

@@ -95,6 +95,23 @@ Public Class SettingsTests
             Ui.Answer("書込みが終了しました", DialogResult.OK)
             Assert.Equal(&HAA, PasswordOnOff(Setup(ui)))
             Assert.True(CBool(ui.Calls("PrFncIniChkSetupData", 0, SdCard.Card.Key)))
+
+            ' setup.dat gone from the card: the desktop copy holds the settings, the new password and its flag
+            cfg = OpenSettings(ui)
+            cfg.Invoke(Sub() cfg.RadioButton4.PerformClick())
+            cfg.BeginInvoke(Sub() cfg.BtnSetPass.PerformClick())
+            id = Ui.OpenForm(Of FrmID)()
+            Ui.EnterPassword(id, "4321")
+            Assert.NotNull(Ui.OpenBox())
+            File.Delete(ui.Card & "setup.dat")
+            Ui.Answer("パスワード設定を変更しますか", DialogResult.Yes)
+            Ui.Answer("デスクトップに設定したデータ", DialogResult.OK)
+            Dim desk As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "setup.dat")
+            File.Copy(desk, ui.Card & "setup.dat")
+            File.SetAttributes(desk, FileAttributes.Normal) : File.Delete(desk)
+            Assert.Equal(&H55, Setup(ui)(6))
+            Assert.True(CBool(ui.Calls("PrFncIniChkSetupData", 0, SdCard.Card.Key)))
+            Assert.Equal({4, 3, 2, 1}, {mdlAvi.SetUp_PW.PWord01, mdlAvi.SetUp_PW.PWord02, mdlAvi.SetUp_PW.PWord03, mdlAvi.SetUp_PW.PWord04}.Select(Function(b) CInt(b)))
         End Using
     End Sub
 
@@ -162,6 +179,7 @@ Public Class SettingsTests
             ui.Run(Sub() ui.Main.Btn_Menu.PerformClick())
 
             Dim app As String = mdlFileCtrl.PuFncAppPath()
+            ui.Calls("Frm_Main_KeyPress", ui.Main, New KeyPressEventArgs("あ"c))       ' a kana typed: nothing happens
             Dim esc = Sub() ui.Main.BeginInvoke(Sub() ui.Calls("Frm_Main_KeyPress", ui.Main, New KeyPressEventArgs(ChrW(27))))
             esc()
             Ui.Answer("本アプリを終了します。", DialogResult.No)

@@ -82,6 +82,9 @@ Public Class StartTests
             Dim frm As FrmID = Ui.OpenForm(Of FrmID)()
             Assert.NotNull(frm)
             Assert.Equal("*"c, frm.Invoke(Function() frm.TextBox1.PasswordChar))
+            Ui.EnterPassword(frm, "12a4")                                  ' pasted text: OK waits for digits
+            Assert.Equal("14", frm.Invoke(Function() frm.TextBox1.Text & frm.TextBox4.Text))
+            Assert.Equal(0, mdlAvi.intPWNGCnt)
             Ui.EnterPassword(frm, "1243")
             Assert.Equal("", frm.Invoke(Function() frm.TextBox1.Text & frm.TextBox4.Text))
             Assert.Equal(1, mdlAvi.intPWNGCnt)
