@@ -3,8 +3,8 @@
 ' It writes a card folder: system.sys and backup.sys (recording tables, event tables, travel records),
 ' setup.dat (settings, key, password) and the recordings 0\0.dat, 0\1.dat, ... (folder = number \ 100,
 ' name = number Mod 100), each a 512-byte header followed by the movi chunks and idx1 of an MJPEG AVI.
-' Every offset, marker and sum is the inverse of the viewer's readers: src/mdlAvi.vb, src/Frm_Main.7.vb,
-' src/Frm_Main.8.vb and src/FrmConfig.vb (the reader is named at each place).
+' Every offset, marker and sum is the inverse of the viewer's readers: src/mdlAvi.vb, src/Frm_Main.*.vb
+' and src/FrmConfig.vb (the reader is named at each place).
 '
 '   mono SdCard.exe <folder> [--recordings N] [--files-per-recording F] [--frames-per-file K]
 '                   [--password DDDD] [--clear] [--broken-sum [sys|system|setup|header|travel]] [--empty]
@@ -44,10 +44,10 @@ Public Module Card
     Public Const MinutesBetweenRecordings As Integer = 15
     Public Const SystemStamp As UInteger = 2            ' backup.sys carries SystemStamp - 1
 
-    Private Const MARKER As UInteger = &H11223344UI     ' Frm_Main.7 / Frm_Main.8: marker word
+    Private Const MARKER As UInteger = &H11223344UI     ' Frm_Main: marker word
     Private Const VALID As UInteger = &H80UI            ' first word of each section/header/block: bit &H80
 
-    ' ---- system.sys (Frm_Main.7 PrFncChkSystemFile, PrFncIniChkSystem; mdlAvi PrSubSetSysData_All/_Trg)
+    ' ---- system.sys (Frm_Main PrFncChkSystemFile, PrFncIniChkSystem; mdlAvi PrSubSetSysData_All/_Trg)
     Private Const SYS_SUM1 As Integer = 1020            ' section 0..1023
     Private Const SYS_SEC2 As Integer = 1024            ' section 1024..2559, switch-event table (DEF_SOF_START)
     Private Const SYS_SUM2 As Integer = 2556
@@ -78,7 +78,7 @@ Public Module Card
     Private Const TRV_SUM As Integer = 56316
     Private Const SYS_LEN As Integer = TRV_START + 56320
 
-    ' ---- recording header (mdlAvi DEF_HOF_*, Frm_Main.7 PrFncIniChkAviData)
+    ' ---- recording header (mdlAvi DEF_HOF_*, Frm_Main PrFncIniChkAviData)
     Private Const HDR As Integer = 512
     Private Const HOF_PREVNO As Integer = 16
     Private Const HOF_NEXTNO As Integer = 18
@@ -118,7 +118,7 @@ Public Module Card
     Private Const JCM_DSPSPD As Integer = 92             ' flag, Int16 km/h at 94
     Private Const JCM_SAFCTD As Integer = 96             ' safe-driving, shock, switch counts
 
-    ' ---- setup.dat (Frm_Main.8 PrFncIniChkSetupData, FrmConfig DEF_UOF_*, BtnSetPass_Click)
+    ' ---- setup.dat (Frm_Main PrFncIniChkSetupData, FrmConfig DEF_UOF_*, BtnSetPass_Click)
     Private Const UOF_PCDCLR As Integer = 4              ' &H55 = data-clear request
     Private Const UOF_BLK2 As Integer = 512
 
@@ -204,7 +204,7 @@ Public Module Card
     End Sub
 
     ''' <summary>The readers' sum: 32-bit words from pFrom to pTo - 4, plus 1, low 32 bits
-    ''' (Frm_Main.8 PrFncAddSum, FrmConfig PuFncAddSum).</summary>
+    ''' (Frm_Main PrFncAddSum, FrmConfig PuFncAddSum).</summary>
     Public Function AddSum(data As Byte(), pFrom As Integer, pTo As Integer) As UInteger
         Dim s As Long = 0
         For i As Integer = pFrom To pTo - 4 Step 4
@@ -396,7 +396,7 @@ Public Module Card
     End Sub
 
     ''' <summary>Five travel records in the ring from record 998 (so it wraps to 0); record 0 has its
-    ''' validity bit clear (Frm_Main.7 PrSubWrTravelData, PrFncChkTravelPmit).</summary>
+    ''' validity bit clear (Frm_Main PrSubWrTravelData, PrFncChkTravelPmit).</summary>
     Private Sub PutTravel(sys As Byte())
         Dim first As Integer = 998, count As Integer = 5
         PutI16(sys, TRV_START + 4, first)

@@ -1,6 +1,6 @@
 Imports iSafeView
 
-''' <summary>Card checks: system.sys/backup.sys (Frm_Main.7), recording headers, setup.dat (Frm_Main.8).</summary>
+''' <summary>Frm_Main's card checks: system.sys/backup.sys, recording headers, setup.dat.</summary>
 <Collection("ui")>
 Public Class CardCheckRuleTests
 

@@ -1,6 +1,6 @@
 Imports iSafeView
 
-''' <summary>Jobs 6 and 7: the recording list and its categories.</summary>
+''' <summary>The recording list and its categories.</summary>
 <Collection("ui")>
 Public Class MenuTests
 

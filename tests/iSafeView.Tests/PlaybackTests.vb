@@ -3,7 +3,7 @@ Imports System.Threading
 Imports DirectShowUtility
 Imports iSafeView
 
-''' <summary>Jobs 8 to 15: opening a recording, the sensor panel, the controls, map, exports, menu.</summary>
+''' <summary>Opening a recording, the sensor panel, the controls, map, exports, menu.</summary>
 <Collection("ui")>
 Public Class PlaybackTests
 

@@ -1,6 +1,6 @@
 Imports iSafeView
 
-''' <summary>Jobs 16 and 17: the settings dialog and its other page; job 18: window and end.</summary>
+''' <summary>The settings dialog and its other page; the window and its end.</summary>
 <Collection("ui")>
 Public Class SettingsTests
 

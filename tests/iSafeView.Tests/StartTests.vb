@@ -1,6 +1,6 @@
 Imports iSafeView
 
-''' <summary>Jobs 1 to 5: start, card search, room check, card checks, password.</summary>
+''' <summary>Start, card search, room check, card checks, password.</summary>
 <Collection("ui")>
 Public Class StartTests
 

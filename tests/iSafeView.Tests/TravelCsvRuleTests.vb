@@ -2,7 +2,7 @@ Imports System.Text
 Imports System.Threading
 Imports iSafeView
 
-''' <summary>The travel records as CSV (Frm_Main.7 PrFncMkCsvTravel, PrSubWrTravelData, PrFncChkTravelPmit).</summary>
+''' <summary>The travel records as CSV (Frm_Main PrFncMkCsvTravel, PrSubWrTravelData, PrFncChkTravelPmit).</summary>
 <Collection("ui")>
 Public Class TravelCsvRuleTests
 
