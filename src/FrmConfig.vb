@@ -33,7 +33,7 @@ Friend Class FrmConfig
     Private Const DEF_UOF_SPDALM As Integer = 477
 
     '-------------------------------------------------------------------------------
-    '　Zii Variable
+    '　Member Variable
     '-------------------------------------------------------------------------------
     Dim bytSetUp() As Byte
     Dim bytSetUp_Update() As Byte
@@ -65,7 +65,7 @@ Friend Class FrmConfig
         '---------------------------------------------
         Dim ii As Integer
         Dim strOKNG As String
-        Dim bytSetUp_NorW() As Byte
+        Dim bytSetUp_Now() As Byte
         Dim bytCode As Byte
         Dim bytCode02 As Byte
 
@@ -131,9 +131,9 @@ Friend Class FrmConfig
                     Me.Refresh()
 
                     If SetUp_PW_Set.blnPwInOK = True Then 'パスワード設定変更処理
-                        bytSetUp_NorW = PrFncReadSetupData(0)
+                        bytSetUp_Now = PrFncReadSetupData(0)
                         For ii = DEF_UOF_OILODO To 478
-                            If bytSetUp_NorW(ii) <> bytSetUp_Update2(ii) Then
+                            If bytSetUp_Now(ii) <> bytSetUp_Update2(ii) Then
                                 bytSetUp_Update2(DEF_UOF_PCSCHG) = &H55
                                 Exit For
                             End If
@@ -163,33 +163,33 @@ Friend Class FrmConfig
                             End If
                         End If
                         SetUp_PW_Set.blnPwInOK = False 'パスワード設定終了
-                        bytSetUp_NorW = Nothing
-                        bytSetUp_NorW = Nothing
+                        bytSetUp_Now = Nothing
+                        bytSetUp_Now = Nothing
                     Else
-                        bytSetUp_NorW = PrFncReadSetupData(1)
+                        bytSetUp_Now = PrFncReadSetupData(1)
 
                         If bytSetUp_Update(DEF_UOF_PCINIT) = &H55 Then '工場出荷時の状態に戻す場合
                             bytCode = &HAA
-                            bytCode = bytCode Xor bytSetUp_NorW(20)
-                            bytSetUp_NorW(25) = bytCode Xor bytSetUp_NorW(21)
+                            bytCode = bytCode Xor bytSetUp_Now(20)
+                            bytSetUp_Now(25) = bytCode Xor bytSetUp_Now(21)
 
                         ElseIf bytSetUp_Update(DEF_UOF_PCDCLR) = &H55 And bytSetUp_Update(DEF_UOF_PCPCHG) = &H55 And bytSetUp_Update(DEF_UOF_PCSCHG) = 0 Then 'パスワードのクリア
                             If intCloseNo = 3 Then
                                 bytCode02 = &HAA
-                                bytCode02 = bytCode02 Xor bytSetUp_NorW(20)
-                                bytSetUp_NorW(25) = bytCode02 Xor bytSetUp_NorW(21)
+                                bytCode02 = bytCode02 Xor bytSetUp_Now(20)
+                                bytSetUp_Now(25) = bytCode02 Xor bytSetUp_Now(21)
 
                             End If
 
                         End If
 
-                        If PrFncWriteSetupData(bytSetUp_Update, bytSetUp_NorW) = True Then
+                        If PrFncWriteSetupData(bytSetUp_Update, bytSetUp_Now) = True Then
 
                             MessageBox.Show("書き込みが終了しました。",
                                       "書き込み完了", MessageBoxButtons.OK, MessageBoxIcon.None)
                         Else
 
-                            If PrFncWriteSetupData_DeskTop(bytSetUp_Update, bytSetUp_NorW) = True Then
+                            If PrFncWriteSetupData_DeskTop(bytSetUp_Update, bytSetUp_Now) = True Then
 
                                 MessageBox.Show("SDカードに書き込みができませんでした。" & vbCrLf & vbCrLf & _
                                                      "「setup.dat｣をデスクトップに保存しました。" & vbCrLf & _
@@ -205,8 +205,8 @@ Friend Class FrmConfig
 
                         End If
 
-                        bytSetUp_NorW = Nothing
-                        bytSetUp_NorW = Nothing
+                        bytSetUp_Now = Nothing
+                        bytSetUp_Now = Nothing
                     End If
 
                 Else
@@ -1233,16 +1233,16 @@ Friend Class FrmConfig
         Buffer.BlockCopy(pbytData, 0, bytCData, 0, pbytData.Length)
         Buffer.BlockCopy(pbytPass, 0, bytCData, pbytData.Length, pbytPass.Length)
         Try
-            Dim strF As String = Sys.strRootDir & "setup.dat"
+            Dim strFileName As String = Sys.strRootDir & "setup.dat"
             Dim FnAttB As FileAttributes
 
-            FnAttB = File.GetAttributes(strF)
+            FnAttB = File.GetAttributes(strFileName)
             FnAttB = FnAttB And Not FileAttributes.ReadOnly
-            File.SetAttributes(strF, FnAttB)
+            File.SetAttributes(strFileName, FnAttB)
 
             File.WriteAllBytes(Sys.strRootDir & "setup.dat", bytCData)
             FnAttB = FnAttB Or FileAttributes.ReadOnly
-            File.SetAttributes(strF, FnAttB)
+            File.SetAttributes(strFileName, FnAttB)
             blnOKNG = True
         Catch
         End Try
@@ -1543,26 +1543,26 @@ Friend Class FrmConfig
         If SetUp_PW_Set.blnPwInOK = True Then
             Me.bytSetUp = PrFncReadSetupData(1)
             ReDim Me.bytSetUp_Update(Me.bytSetUp.Length - 1)
-            Dim bytCode32 As UInteger
-            bytCode32 = BitConverter.ToUInt32(Me.bytSetUp, &H1F4)
-            bytCode32 = bytCode32 Xor BitConverter.ToUInt32(Me.bytSetUp, 404)
-            bytCode32 = bytCode32 Xor BitConverter.ToUInt32(Me.bytSetUp, 200)
+            Dim uintCode32 As UInteger
+            uintCode32 = BitConverter.ToUInt32(Me.bytSetUp, &H1F4)
+            uintCode32 = uintCode32 Xor BitConverter.ToUInt32(Me.bytSetUp, 404)
+            uintCode32 = uintCode32 Xor BitConverter.ToUInt32(Me.bytSetUp, 200)
 
             Call PrSubSetRandomVal(Me.bytSetUp_Update)
-            Dim bytA(-1) As Byte
-            bytCode32 = bytCode32 Xor BitConverter.ToUInt32(Me.bytSetUp_Update, 404)
-            bytCode32 = bytCode32 Xor BitConverter.ToUInt32(Me.bytSetUp_Update, 200)
+            Dim bytCodeArr(-1) As Byte
+            uintCode32 = uintCode32 Xor BitConverter.ToUInt32(Me.bytSetUp_Update, 404)
+            uintCode32 = uintCode32 Xor BitConverter.ToUInt32(Me.bytSetUp_Update, 200)
 
-            bytA = BitConverter.GetBytes(bytCode32)
-            Buffer.BlockCopy(bytA, 0, Me.bytSetUp_Update, &H1F4, 4)
+            bytCodeArr = BitConverter.GetBytes(uintCode32)
+            Buffer.BlockCopy(bytCodeArr, 0, Me.bytSetUp_Update, &H1F4, 4)
 
-            bytCode32 = BitConverter.ToUInt32(Me.bytSetUp, 504)
-            bytA = BitConverter.GetBytes(bytCode32)
-            Buffer.BlockCopy(bytA, 0, Me.bytSetUp_Update, 504, 4)
+            uintCode32 = BitConverter.ToUInt32(Me.bytSetUp, 504)
+            bytCodeArr = BitConverter.GetBytes(uintCode32)
+            Buffer.BlockCopy(bytCodeArr, 0, Me.bytSetUp_Update, 504, 4)
 
-            bytCode32 = &H80
-            bytA = BitConverter.GetBytes(bytCode32)
-            Buffer.BlockCopy(bytA, 0, Me.bytSetUp_Update, 0, 4)
+            uintCode32 = &H80
+            bytCodeArr = BitConverter.GetBytes(uintCode32)
+            Buffer.BlockCopy(bytCodeArr, 0, Me.bytSetUp_Update, 0, 4)
 
             bytCode = SetUp_PW_Set.PWOnOff
             bytCode = bytCode Xor Me.bytSetUp_Update(20)

@@ -484,7 +484,7 @@ Partial Public Class Frm_Main
 
         Erase JpgComm
         Erase JpgComm
-        intDrawCnt = 0
+        fltDrawCnt = 0
         ' Leaves JpgComm as a one-element array rather than Nothing.
         ReDim JpgComm(0)
         ''        ゴミデータが残っているため、初期化
@@ -571,7 +571,7 @@ Partial Public Class Frm_Main
     Private Sub PrSubSetSeekRate(ByVal pGrp As FilterGraphManager, ByVal pBaseRate As Double, ByVal pChngRate As Double)
 
         Dim dblRate As Double
-        Dim lngCode As Integer
+        Dim intCode As Integer
 
         Try
             With pGrp.IMediaSeeking
@@ -580,9 +580,9 @@ Partial Public Class Frm_Main
                 ' Toggles between the two rates: e.g. base 1 and change 0.5 turns 1 into 0.5 and
                 ' any other rate back into 1. Failures are only traced.
                 If dblRate = pBaseRate Then
-                    lngCode = .SetRate(pChngRate)
+                    intCode = .SetRate(pChngRate)
                 Else
-                    lngCode = .SetRate(pBaseRate)
+                    intCode = .SetRate(pBaseRate)
                 End If
             End With
         Catch ex As Exception
@@ -646,47 +646,47 @@ Partial Public Class Frm_Main
             Console.WriteLine(eachFolderBrowserDialog.SelectedPath)
 
             Dim filename As String
-            Dim TmpTxt As String
-            Dim Str1 As String
-            Dim TmpInt1, TmpInt2 As Integer
+            Dim strStatus As String
+            Dim strSavePath As String
+            Dim intStartNo, intEndNo As Integer
 
 
             If BtnMkData.ImageKey = "avi_out.png" Then
                 With SBLbl_Status
                     ' The status text is kept here and put back after both export calls finish.
-                    TmpTxt = .Text
+                    strStatus = .Text
                     .Text = "Aviファイル作成中..."
                 End With
                 Call PrSubBtnImageChange(False)
 
                 Btn_MkJpg.ImageKey = "jpg_out30.png"
                 Me.Refresh()
-                TmpInt1 = CInt(mstrFileName)
+                intStartNo = CInt(mstrFileName)
                 ' Exports at most eight clips, the current one through current + 7, capped at
                 ' intSaveNo; e.g. current 3 with intSaveNo 20 gives 3 to 10, with intSaveNo 6
                 ' gives 3 to 6.
                 If Sys.MkAvi.intSaveNo <= CInt(mstrFileName) + 7 Then
-                    TmpInt2 = Sys.MkAvi.intSaveNo
+                    intEndNo = Sys.MkAvi.intSaveNo
                 Else
-                    TmpInt2 = CInt(mstrFileName) + 7
+                    intEndNo = CInt(mstrFileName) + 7
                 End If
                 ' Named by date and time to the second, as the JPEG and CSV exports are.
                 filename = String.Format("{0:yyMMdd_HHmmss}", Now)
                 '選択したフォルダの完全パスを取得する
-                Str1 = eachFolderBrowserDialog.SelectedPath & "\"
-                PuSubMkAvi_Export(Str1, filename & ".avi", TmpInt1, TmpInt2)
-                PuSubMkAvi_Export2(Str1, filename, TmpInt1, TmpInt2)
-                SBLbl_Status.Text = TmpTxt
+                strSavePath = eachFolderBrowserDialog.SelectedPath & "\"
+                PuSubMkAvi_Export(strSavePath, filename & ".avi", intStartNo, intEndNo)
+                PuSubMkAvi_Export2(strSavePath, filename, intStartNo, intEndNo)
+                SBLbl_Status.Text = strStatus
             Else
                 ' プレイボタンを押せなくする
                 Call PrSubBtnImageChange(False)
 
                 Me.Refresh()
                 filename = String.Format("{0:yyMMdd_HHmmss}", Now) & ".csv"
-                Str1 = eachFolderBrowserDialog.SelectedPath & "\" & filename
+                strSavePath = eachFolderBrowserDialog.SelectedPath & "\" & filename
                 ' Only the CSV path can clear MkCompFlg; the AVI path always shows the completion
                 ' message.
-                MkCompFlg = PrFncMkCsvTravel(Str1)
+                MkCompFlg = PrFncMkCsvTravel(strSavePath)
 
             End If
 
@@ -721,7 +721,7 @@ Partial Public Class Frm_Main
                 Else
                     .CurrentPosition = TBar_Position.Value / POSITIONBIAS
                 End If
-                intDrawCnt = .CurrentPosition
+                fltDrawCnt = .CurrentPosition
                 ' A stopped graph is cued again so the frame at the new position is shown.
                 If .State = FilterGraphManager.GraphState.Stop Then
                     .StopWhenReady()
@@ -734,7 +734,7 @@ Partial Public Class Frm_Main
                 Else
                     .CurrentPosition = TBar_Position.Value / POSITIONBIAS
                 End If
-                intDrawCnt = .CurrentPosition
+                fltDrawCnt = .CurrentPosition
                 If .State = FilterGraphManager.GraphState.Stop Then
                     .StopWhenReady()
                 End If
@@ -749,23 +749,23 @@ Partial Public Class Frm_Main
 
     Private Sub PicGraph_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicGraph.MouseDown
 
-        If gintGrStep <> 0 Then
+        If fltGrStep <> 0 Then
             ' Converts the click x into seconds: e.g. with a step of 5 px, a click 50 px right of
             ' DEF_POSX_START gives 10.
-            intDrawCnt = CSng((e.Location.X - DEF_POSX_START) / gintGrStep) 'SET jpg
+            fltDrawCnt = CSng((e.Location.X - DEF_POSX_START) / fltGrStep) 'SET jpg
             mEventCancel = True
             With TBar_Position
                 ' Clicks outside the slider range in the strip left of x = 28 toggle a graph
                 ' channel instead, in 10 px bands: 70-80 X, 80-90 Y, 90-100 Z, then C down to
                 ' DEF_POSY_END.
-                If .Minimum <= intDrawCnt * POSITIONBIAS And .Maximum >= intDrawCnt * POSITIONBIAS Then
-                    .Value = intDrawCnt * POSITIONBIAS
+                If .Minimum <= fltDrawCnt * POSITIONBIAS And .Maximum >= fltDrawCnt * POSITIONBIAS Then
+                    .Value = fltDrawCnt * POSITIONBIAS
                     If mintGraphState = 1 Then
-                        mGrp.CurrentPosition = intDrawCnt
+                        mGrp.CurrentPosition = fltDrawCnt
                         ' A seek at or past the end is pulled back to 2 s before Duration.
                         If mGrp.CurrentPosition >= mGrp.Duration Then mGrp.CurrentPosition = mGrp.Duration - 2
                     Else
-                        mGrp2.CurrentPosition = intDrawCnt
+                        mGrp2.CurrentPosition = fltDrawCnt
                         If mGrp2.CurrentPosition >= mGrp2.Duration Then mGrp2.CurrentPosition = mGrp2.Duration - 2
                     End If
 
@@ -807,19 +807,19 @@ Partial Public Class Frm_Main
         Else
             ' With no graph step, x is mapped as X / 10 * 2 - 6, e.g. X = 100 gives 14; only the
             ' slider moves here, not the graph.
-            intDrawCnt = CSng(e.Location.X / 10 * 2 - 6)
+            fltDrawCnt = CSng(e.Location.X / 10 * 2 - 6)
             With TBar_Position
-                If .Minimum <= CInt(intDrawCnt * POSITIONBIAS) And .Maximum >= CInt(intDrawCnt * POSITIONBIAS) Then
-                    .Value = CInt(intDrawCnt * POSITIONBIAS)
+                If .Minimum <= CInt(fltDrawCnt * POSITIONBIAS) And .Maximum >= CInt(fltDrawCnt * POSITIONBIAS) Then
+                    .Value = CInt(fltDrawCnt * POSITIONBIAS)
                 End If
             End With
         End If
         ' Negative positions from clicks left of the start are clamped to 0 after the slider has
         ' already been range-checked.
-        If intDrawCnt < 0 Then intDrawCnt = 0
+        If fltDrawCnt < 0 Then fltDrawCnt = 0
 
 
-        ' Repaints the form so the graph is drawn again for the new intDrawCnt.
+        ' Repaints the form so the graph is drawn again for the new fltDrawCnt.
         Me.Refresh()
 
     End Sub

@@ -78,7 +78,7 @@ Partial Public Class Frm_Main
         fltYaxis = 30.0
         ' Each step draws a segment from sample intNo to intNo + 2, so only every second JpgComm
         ' entry becomes a vertex.
-        For fltWork2 = fltYaxis To 860 Step gintGrStep
+        For fltWork2 = fltYaxis To 860 Step fltGrStep
             If DbDurat(mstrFileName) > 0 Then
                 ' intNo \ 2 counts the plotted points. With a duration of 30, the last segment
                 ' starts at intNo 60.
@@ -99,25 +99,25 @@ Partial Public Class Frm_Main
             If DspSet.blnG_X = True Then
                 e.Graphics.DrawString("X: ", myFont, Brushes.White, 2, 70)
                 myPen.Brush = Brushes.Lime
-                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenX_G * fltScale), fltWork2 + gintGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenX_G * fltScale))
+                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenX_G * fltScale), fltWork2 + fltGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenX_G * fltScale))
             End If
             If DspSet.blnG_Y = True Then
                 e.Graphics.DrawString("Y: ", myFont, Brushes.White, 2, 80)
                 myPen.Brush = Brushes.Aqua
                 myPen.Brush = Brushes.DeepSkyBlue
-                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenY_G * fltScale), fltWork2 + gintGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenY_G * fltScale))
+                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenY_G * fltScale), fltWork2 + fltGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenY_G * fltScale))
             End If
 
             If DspSet.blnG_Z = True Then
                 e.Graphics.DrawString("Z: ", myFont, Brushes.White, 2, 90)
                 myPen.Brush = Brushes.Orchid
-                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenZ_G * fltScale), fltWork2 + gintGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenZ_G * fltScale))
+                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenZ_G * fltScale), fltWork2 + fltGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenZ_G * fltScale))
             End If
 
             If DspSet.blnG_C = True Then
                 e.Graphics.DrawString("C: ", myFont, Brushes.White, 2, 100)
                 myPen.Brush = Brushes.DarkOrange
-                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenC_G * fltScale), fltWork2 + gintGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenC_G * fltScale))
+                e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenC_G * fltScale), fltWork2 + fltGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenC_G * fltScale))
             End If
 
             ' A marker is drawn only at the start of a run of nonzero counts: at the first sample,
@@ -228,18 +228,18 @@ Partial Public Class Frm_Main
     ''' The HTML refers to the PNG by a relative name, so both files must sit in the ApTemp folder.
     ''' That folder must already exist, and existing files are overwritten.
     ''' </summary>
-    Private Sub PrSubInitGmapArea(pFlieName As String)
+    Private Sub PrSubInitGmapArea(pFileName As String)
 
         Dim bytInit() As Byte = My.Resources.isafe_lg
 
-        File.WriteAllBytes(mdlFileCtrl.PuFncAppPath() + "ApTemp\" + pFlieName + ".png", bytInit)
+        File.WriteAllBytes(mdlFileCtrl.PuFncAppPath() + "ApTemp\" + pFileName + ".png", bytInit)
         bytInit = Nothing
 
         bytInit = Nothing
 
         Dim strHtml As String = "<HTML><BODY onSelectStart=""return false"" bgcolor=""#000000"" >" +
-                                "<IMG SRC=""" + pFlieName + ".png"" WIDTH=""220"" HEIGHT=""210"" hspace=""10"" vspace=""10""></BODY ></HTML>"
-        File.WriteAllText(mdlFileCtrl.PuFncAppPath() + "ApTemp\" + pFlieName + ".html", strHtml)
+                                "<IMG SRC=""" + pFileName + ".png"" WIDTH=""220"" HEIGHT=""210"" hspace=""10"" vspace=""10""></BODY ></HTML>"
+        File.WriteAllText(mdlFileCtrl.PuFncAppPath() + "ApTemp\" + pFileName + ".html", strHtml)
         strHtml = Nothing
         strHtml = Nothing
 
@@ -314,34 +314,34 @@ Partial Public Class Frm_Main
 
     Private Sub PrSubMkJpg_Export(ByVal pGrp As DirectShowUtility.FilterGraphManager, ByVal pstrFilePath As String)
 
-        Dim pBmp As Bitmap
+        Dim bmpFrame As Bitmap
         Dim iLen As Integer
-        Dim img As IntPtr
+        Dim ptrImg As IntPtr
         Dim iWidth, iHeight As Integer
 
         ' The first call passes a null buffer to get the required size in iLen. The second call
         ' fills the buffer allocated from that size.
         pGrp.IBasicVideo2.GetCurrentImage(iLen, IntPtr.Zero)
-        img = Marshal.AllocHGlobal(iLen)
-        pGrp.IBasicVideo2.GetCurrentImage(iLen, img)
+        ptrImg = Marshal.AllocHGlobal(iLen)
+        pGrp.IBasicVideo2.GetCurrentImage(iLen, ptrImg)
 
         pGrp.IBasicVideo2.get_SourceWidth(iWidth)
         pGrp.IBasicVideo2.get_SourceHeight(iHeight)
 
         ' DirectShow returns the frame as a packed DIB with its rows stored bottom-up, so the
         ' Bitmap starts at the last row and uses a negative stride. For a width of 640, the stride
-        ' is -2560 and the scan starts at img + iLen - 2560. This only holds for 32bpp frames
+        ' is -2560 and the scan starts at ptrImg + iLen - 2560. This only holds for 32bpp frames
         ' whose pixel data ends the buffer.
-        pBmp = New Bitmap(iWidth, iHeight, -1 * (iWidth * 4), Imaging.PixelFormat.Format32bppRgb, CType(CLng(img) + (iLen - 1 * (iWidth * 4)), IntPtr))
+        bmpFrame = New Bitmap(iWidth, iHeight, -1 * (iWidth * 4), Imaging.PixelFormat.Format32bppRgb, CType(CLng(ptrImg) + (iLen - 1 * (iWidth * 4)), IntPtr))
         ' nBmp copies the pixels, so the saved JPEG no longer depends on the unmanaged buffer
-        ' behind pBmp.
-        Dim nBmp As New Bitmap(pBmp, iWidth, iHeight)
+        ' behind bmpFrame.
+        Dim nBmp As New Bitmap(bmpFrame, iWidth, iHeight)
         nBmp.Save(pstrFilePath, Imaging.ImageFormat.Jpeg)
 
-        pBmp.Dispose()
-        Marshal.FreeHGlobal(img)
+        bmpFrame.Dispose()
+        Marshal.FreeHGlobal(ptrImg)
         nBmp.Dispose()
-        pBmp = Nothing
+        bmpFrame = Nothing
         nBmp = Nothing
 
     End Sub
@@ -355,27 +355,27 @@ Partial Public Class Frm_Main
 
         Dim sjEnc As Encoding = Encoding.GetEncoding("shift_jis")
         Dim intStart, intEnd As Integer
-        Dim bytSysFlt(), bytProc() As Byte
+        Dim bytSysFile(), bytProc() As Byte
         Dim FuncReturn As Boolean
 
         FuncReturn = False
 
-        bytSysFlt = File.ReadAllBytes(Sys.strRootDir & "system.sys")
+        bytSysFile = File.ReadAllBytes(Sys.strRootDir & "system.sys")
         intStart = 6656
         intEnd = intStart + 56320
         ReDim bytProc(intEnd - intStart)
-        Buffer.BlockCopy(bytSysFlt, intStart, bytProc, 0, intEnd - intStart)
-        bytSysFlt = Nothing
-        bytSysFlt = Nothing
+        Buffer.BlockCopy(bytSysFile, intStart, bytProc, 0, intEnd - intStart)
+        bytSysFile = Nothing
+        bytSysFile = Nothing
 
         If PrFncAddSum(bytProc, 0, 56316) <> BitConverter.ToUInt32(bytProc, 56316) Then
             bytProc = Nothing
             bytProc = Nothing
-            bytSysFlt = File.ReadAllBytes(Sys.strRootDir & "backup.sys")
+            bytSysFile = File.ReadAllBytes(Sys.strRootDir & "backup.sys")
             ReDim bytProc(intEnd - intStart)
-            Buffer.BlockCopy(bytSysFlt, intStart, bytProc, 0, intEnd - intStart)
-            bytSysFlt = Nothing
-            bytSysFlt = Nothing
+            Buffer.BlockCopy(bytSysFile, intStart, bytProc, 0, intEnd - intStart)
+            bytSysFile = Nothing
+            bytSysFile = Nothing
 
             If PrFncAddSum(bytProc, 0, 56316) <> BitConverter.ToUInt32(bytProc, 56316) Then
                 MessageBox.Show("運行データの異常を検出しました。" & vbCrLf & "本体にSDカードを挿入し、起動すると自動的に修復を行います。", "運行データ異常検出", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -411,8 +411,8 @@ Partial Public Class Frm_Main
             Exit Sub
         End If
 
-        Dim strOnTime, strTotlTime, strDistance, strChkTime1, strChkTime2, strEvnt1, strEvnt2, strEvnt3, strEvnt4 As String
-        Dim sCnt As Short, strBuf() As String, intWork As Integer
+        Dim strOnTime, strOffTime, strDistance, strChkTime1, strChkTime2, strEvnt1, strEvnt2, strEvnt3, strEvnt4 As String
+        Dim shtYear As Short, strBuf() As String, intWork As Integer
 
         strWork = "ACC On時刻,ACC Off時刻,走行距離(Km),アイドリング時間,速度超過時間,速度超過回数,安全運転報知回数,衝撃トリガ回数,SWトリガ回数" + vbCrLf
         ' WriteAllText replaces any existing file with the header line, and the rows are then
@@ -427,8 +427,8 @@ Partial Public Class Frm_Main
             ' month, day, hour, minute and second.
             If pbytDat(8 + I * 56) = 2 Then
                 ReDim strBuf(10)
-                sCnt = BitConverter.ToInt16(pbytDat, 10 + I * 56)
-                strBuf(0 + 0) = sCnt.ToString("0000")
+                shtYear = BitConverter.ToInt16(pbytDat, 10 + I * 56)
+                strBuf(0 + 0) = shtYear.ToString("0000")
                 strBuf(0 + 1) = "/"
                 strBuf(0 + 2) = pbytDat(10 + I * 56 + 2).ToString("00")
                 strBuf(0 + 3) = "/"
@@ -449,8 +449,8 @@ Partial Public Class Frm_Main
             If intTmp = 1 Then
                 If pbytDat(18 + I * 56) = 2 Then
                     ReDim strBuf(10)
-                    sCnt = BitConverter.ToInt16(pbytDat, 20 + I * 56)
-                    strBuf(0 + 0) = sCnt.ToString("0000")
+                    shtYear = BitConverter.ToInt16(pbytDat, 20 + I * 56)
+                    strBuf(0 + 0) = shtYear.ToString("0000")
                     strBuf(0 + 1) = "/"
                     strBuf(0 + 2) = pbytDat(20 + I * 56 + 2).ToString("00")
                     strBuf(0 + 3) = "/"
@@ -461,9 +461,9 @@ Partial Public Class Frm_Main
                     strBuf(0 + 8) = pbytDat(20 + I * 56 + 5).ToString("00")
                     strBuf(0 + 9) = ":"
                     strBuf(0 + 10) = pbytDat(20 + I * 56 + 6).ToString("00")
-                    strTotlTime = String.Concat(strBuf)
+                    strOffTime = String.Concat(strBuf)
                 Else
-                    strTotlTime = "時刻情報がありません"
+                    strOffTime = "時刻情報がありません"
                 End If
                 '走行距離
                 intWork = BitConverter.ToInt32(pbytDat, 28 + I * 56)
@@ -508,7 +508,7 @@ Partial Public Class Frm_Main
 
             Else
 
-                strTotlTime = Nothing
+                strOffTime = Nothing
                 strDistance = Nothing
                 strChkTime1 = Nothing
                 strChkTime2 = Nothing
@@ -518,7 +518,7 @@ Partial Public Class Frm_Main
                 strEvnt4 = Nothing
             End If
 
-            strBuf = {strOnTime, ",", strTotlTime, ",", strDistance, ",", strChkTime1, ",", strChkTime2,
+            strBuf = {strOnTime, ",", strOffTime, ",", strDistance, ",", strChkTime1, ",", strChkTime2,
                                     ",", strEvnt1, ",", strEvnt2, ",", strEvnt3, ",", strEvnt4, vbCrLf}
             strWork = String.Concat(strBuf)
             File.AppendAllText(pstrPath, strWork, sjEnc)
@@ -572,23 +572,23 @@ Partial Public Class Frm_Main
     Private Function PrFncIniChkSystem(ByVal pID As Integer, ByRef pKey As UInteger) As Boolean
 
         Dim bytSys() As Byte, intDatCount, intFNo As Integer
-        Dim ulSysBkup, uInt1, uInt2 As Long
+        Dim lngSysStamp, uInt1, lngBkupStamp As Long
 
         Dim FncReturn As Boolean = False
         intAllDataZero = 0
 
         intSystemFileNo = 0
-        ulSysBkup = PrFncChkSystemFile("system.sys")
-        uInt2 = PrFncChkSystemFile("backup.sys")
-        If ulSysBkup = -1 Then
-            If Not uInt2 = -1 Then
+        lngSysStamp = PrFncChkSystemFile("system.sys")
+        lngBkupStamp = PrFncChkSystemFile("backup.sys")
+        If lngSysStamp = -1 Then
+            If Not lngBkupStamp = -1 Then
                 intSystemFileNo = 1
             Else
                 Exit Function
             End If
         Else
-            If Not uInt2 = -1 Then
-                If ulSysBkup >= uInt2 Then
+            If Not lngBkupStamp = -1 Then
+                If lngSysStamp >= lngBkupStamp Then
                     intSystemFileNo = 0
                 Else
                     intSystemFileNo = 1
@@ -607,8 +607,8 @@ Partial Public Class Frm_Main
 
         bytSys = File.ReadAllBytes(Sys.strRootDir & strFile)
         If BitConverter.ToInt16(bytSys, &H16) = 0 Then
-            Dim uLng As UInteger = PrFncAddSum(bytSys, 0, 1020)
-            If uLng = BitConverter.ToUInt32(bytSys, 1020) Then
+            Dim uintSum As UInteger = PrFncAddSum(bytSys, 0, 1020)
+            If uintSum = BitConverter.ToUInt32(bytSys, 1020) Then
                 MessageBox.Show("再生するデータがありません。", "SDカード確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 intAllDataZero = 1
                 FncReturn = True
@@ -725,7 +725,7 @@ Partial Public Class Frm_Main
     ''' </summary>
     Private Function PrFncIniChkAviData(ByVal pFNo As Integer, ByVal pFlg As Boolean, ByRef pKey As UInteger) As Boolean
 
-        Dim bytAVIHda() As Byte, strPath As String, uFlt As UInteger
+        Dim bytAVIHda() As Byte, strPath As String, uintWork As UInteger
         Dim fStrm As FileStream
         Dim ex As Exception
 
@@ -748,12 +748,12 @@ Partial Public Class Frm_Main
         If Not pFNo = BitConverter.ToInt32(bytAVIHda, 56) Then
             Exit Function
         End If
-        uFlt = &H11223344
-        If Not uFlt = BitConverter.ToUInt32(bytAVIHda, 504) Then
+        uintWork = &H11223344
+        If Not uintWork = BitConverter.ToUInt32(bytAVIHda, 504) Then
             Exit Function
         End If
-        uFlt = PrFncAddSum(bytAVIHda, 0, 508)
-        If Not uFlt = BitConverter.ToUInt32(bytAVIHda, 508) Then
+        uintWork = PrFncAddSum(bytAVIHda, 0, 508)
+        If Not uintWork = BitConverter.ToUInt32(bytAVIHda, 508) Then
             Exit Function
         End If
         If pFlg = True Then

@@ -13,13 +13,13 @@ Partial Public Class Frm_Main
     Private Sub Frm_Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '>>>>>デバッグビルド処理（本番では、コメントにすること★★★★★
         System.Diagnostics.Trace.Listeners.Add(New System.Diagnostics.TextWriterTraceListener(System.Console.Out))
-        Dim buildDateString As String
+        Dim strVersion As String
         ' There is no separator between Minor and Build, so version 1.2.3 shows as "1.23".
-        buildDateString = _
+        strVersion = _
              My.Application.Info.Version.Major.ToString & "." & _
              My.Application.Info.Version.Minor.ToString & _
              My.Application.Info.Version.Build.ToString
-        Me.Text = DEF_TITLE_VER & buildDateString
+        Me.Text = DEF_TITLE_VER & strVersion
         '<<<<<デバッグビルド処理（本番では、コメントにすること★★★★★
 
         intfrmMainStatus = -1

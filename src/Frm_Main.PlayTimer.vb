@@ -10,8 +10,8 @@ Partial Public Class Frm_Main
 
         ' Declared outside the Try so the segment check below still runs after a display error. It
         ' stays 0 if the position was never read, which skips that check.
-        Dim intDuration As Double
-        Dim intPosition As Double
+        Dim dblDuration As Double
+        Dim dblPosition As Double
 
         Try
             ' Slow motion moves 0.5 s of video once per 1000 ms of tick count, so it plays at half
@@ -79,14 +79,14 @@ Partial Public Class Frm_Main
             End If
 
             If mintGraphState = 1 Then
-                intPosition = mGrp.CurrentPosition
-                intDuration = mGrp.Duration
+                dblPosition = mGrp.CurrentPosition
+                dblDuration = mGrp.Duration
             Else
-                intPosition = mGrp2.CurrentPosition
-                intDuration = mGrp2.Duration
+                dblPosition = mGrp2.CurrentPosition
+                dblDuration = mGrp2.Duration
             End If
             ' Example: 3725.6 s gives Pos 3725, shown as 1:02:05.
-            Dim Pos As Integer = Fix(intPosition)
+            Dim Pos As Integer = Fix(dblPosition)
             Dim P_HH As Integer = Pos \ 3600
             Dim P_MM As Integer = Pos \ 60 Mod 60
             Dim P_SS As Integer = Pos Mod 60
@@ -115,8 +115,8 @@ Partial Public Class Frm_Main
 
             ' Notes are kept per half second. Example: 75.7 s gives (1*60+15)*2+1 = 151. Hours are
             ' not part of the index.
-            If intPosition >= 0 And UBound(JpgComm) > 0 Then
-                If intPosition - Pos > 0.5 Then
+            If dblPosition >= 0 And UBound(JpgComm) > 0 Then
+                If dblPosition - Pos > 0.5 Then
                     PrSubJpgCommentDspOut((P_MM * 60 + P_SS) * 2 + 1)
                 Else
                     PrSubJpgCommentDspOut((P_MM * 60 + P_SS) * 2)
@@ -133,7 +133,7 @@ Partial Public Class Frm_Main
             End If
             ' Buttons greyed during a load are re-enabled only after 1.2 s of the new segment has
             ' played.
-            If intPosition >= 1.2 Then
+            If dblPosition >= 1.2 Then
                 If RadioButton1.Checked = True Then
                     If Btn_Fore.ImageKey = "Forw_ch30.png" And Btn_Menu.ImageKey = "Menu.png" Then
                         Btn_Fore.ImageKey = "Forw_ch.png"
@@ -154,9 +154,9 @@ Partial Public Class Frm_Main
                     ' mEventCancel is True only while the value is set from code. A handler can
                     ' use it to tell this update from a user drag.
                     mEventCancel = True
-                    TBar_Position.Value = intPosition * POSITIONBIAS
+                    TBar_Position.Value = dblPosition * POSITIONBIAS
                     mEventCancel = False
-                    intDrawCnt = intPosition
+                    fltDrawCnt = dblPosition
                 End If
             End If
         Catch ex As Exception
@@ -166,11 +166,11 @@ Partial Public Class Frm_Main
         End Try
 
         '//Next Graph
-        If intPosition > 0 Then
+        If dblPosition > 0 Then
             If mintGraphState = 1 Then
-                PrSubActGrpNext(mGrp, mGrp2, intPosition)
+                PrSubActGrpNext(mGrp, mGrp2, dblPosition)
             Else
-                PrSubActGrpNext(mGrp2, mGrp, intPosition)
+                PrSubActGrpNext(mGrp2, mGrp, dblPosition)
             End If
         End If
 
@@ -231,25 +231,25 @@ Partial Public Class Frm_Main
     ''' Called every tick with the playing graph, the idle graph and the position in seconds. Near
     ''' the end of the segment it preloads and then switches to the next one.
     ''' </summary>
-    Private Sub PrSubActGrpNext(ByVal pGrp As FilterGraphManager, ByVal pNGrp As FilterGraphManager, ByVal pps As Double)
+    Private Sub PrSubActGrpNext(ByVal pGrp As FilterGraphManager, ByVal pNGrp As FilterGraphManager, ByVal pdblPosition As Double)
 
         ' Implicit conversion rounds to the nearest integer, with halves going to even, so this
         ' can differ from Fix above.
-        Dim intHH As Integer = pps
-        Dim intArrayAND As Integer
-        Dim intArrayANV As Integer
+        Dim intPosSec As Integer = pdblPosition
+        Dim intVolume2 As Integer
+        Dim intVolume1 As Integer
         Dim strFilePath As String
 
         ' After a switch, the new segment restarts near 0, which is below the stored time, so
         ' normal status returns.
         If intfrmMainStatus >= 3 Then
-            If dblfrmMainStatusTime > pps Then
+            If dblfrmMainStatusTime > pdblPosition Then
                 intfrmMainStatus = 1
             End If
         End If
 
         '再生終了
-        If pGrp IsNot Nothing And pps >= pGrp.Duration Then
+        If pGrp IsNot Nothing And pdblPosition >= pGrp.Duration Then
             pGrp.Pause()
             If Btn_Play.ImageKey <> "Play.png" Then
                 Btn_Play.ImageKey = "Play.png"
@@ -262,11 +262,11 @@ Partial Public Class Frm_Main
             End If
         End If
         '音声ｵﾌ
-        If pps >= pGrp.Duration - 1.5 And pps < pGrp.Duration - 0.5 Then
+        If pdblPosition >= pGrp.Duration - 1.5 And pdblPosition < pGrp.Duration - 0.5 Then
             ' The volume also marks which stage has run. Stage one sets -700 and stage two sets
             ' -1000, so neither repeats on later ticks within its window.
-            pGrp.IBasicAudio.get_Volume(intArrayANV)
-            If intArrayANV <> -700 Then
+            pGrp.IBasicAudio.get_Volume(intVolume1)
+            If intVolume1 <> -700 Then
                 pGrp.IBasicAudio.put_Volume(-700)
                 ' Segment names are integers, so the next one is current + 1. Example: title_5
                 ' leads to title_6.bas.
@@ -281,7 +281,7 @@ Partial Public Class Frm_Main
                     ' read.
                     Timer_View.Enabled = False
                     Trace.WriteLine("表示ﾃﾞｰﾀ1作成開始: " & Now)
-                    intfrmMainStatus = 3 : dblfrmMainStatusTime = pps
+                    intfrmMainStatus = 3 : dblfrmMainStatusTime = pdblPosition
 
                     WebBrowser1.Stop()
                     PuSubGetJpgComment(Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & mstrNextFileName & ".dat")
@@ -296,10 +296,10 @@ Partial Public Class Frm_Main
             End If
         End If
         '再生終了
-        If pps >= pGrp.Duration - 0.4 Then
+        If pdblPosition >= pGrp.Duration - 0.4 Then
             If mstrFileName <> Nothing Then
-                pGrp.IBasicAudio.get_Volume(intArrayAND)
-                If intArrayAND <> -1000 Then
+                pGrp.IBasicAudio.get_Volume(intVolume2)
+                If intVolume2 <> -1000 Then
                     pGrp.IBasicAudio.put_Volume(-1000)
                     mstrNextFileName = CInt(mstrFileName) + 1
                     strFilePath = Sys.MkAvi.strSavePath _
@@ -321,7 +321,7 @@ Partial Public Class Frm_Main
                         End If
                         ' Set before the graph swap. The next ticks then skip the track bar and
                         ' map counter until playback passes the stored position again.
-                        intfrmMainStatus = 4 : dblfrmMainStatusTime = pps
+                        intfrmMainStatus = 4 : dblfrmMainStatusTime = pdblPosition
 
                         mstrFileName = mstrNextFileName
                         WebBrowser1.Stop()
@@ -373,7 +373,7 @@ Partial Public Class Frm_Main
             ' progress.
             If gblnWLine Then
                 If intfrmMainStatus < 3 Then
-                    PrSubJsCnt_Renew(intHH, pGrp.Duration)
+                    PrSubJsCnt_Renew(intPosSec, pGrp.Duration)
                 End If
             End If
             If WebBrowser1.Url.LocalPath <> IO.Path.Combine(PuFncAppPath(), "ApTemp", "isfv_op.html") Then

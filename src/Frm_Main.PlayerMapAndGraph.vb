@@ -432,14 +432,14 @@ Partial Public Class Frm_Main
 
     'Mapデータのベース作成
     Private Sub PrSubMkGmapHtml(ByVal pPath As String)
-        Dim itype As Encoding = Encoding.GetEncoding("UTF-8")
-        Dim strCntntx As String
+        Dim objEnc As Encoding = Encoding.GetEncoding("UTF-8")
+        Dim strContent As String
 
         ' The resource holds the page head up to an open array. The coordinate lines are appended,
         ' and "];" closes it.
-        strCntntx = My.Resources.gmap
-        strCntntx = strCntntx & PrFncMkGmapGpsData()
-        strCntntx = strCntntx & "];" & vbCrLf & _
+        strContent = My.Resources.gmap
+        strContent = strContent & PrFncMkGmapGpsData()
+        strContent = strContent & "];" & vbCrLf & _
                                 vbTab & "</script>" & vbCrLf & _
                                 vbTab & "</head>" & vbCrLf & _
                                 vbTab & "<body bgcolor=""#000000"" onload=""onLoad()"" onunload=""onUnLoad()"">" & vbCrLf & _
@@ -448,15 +448,15 @@ Partial Public Class Frm_Main
                                 vbTab & "</html>" & vbCrLf
 
         'Html(画面データ)の生成
-        File.WriteAllText(pPath, strCntntx, itype)
+        File.WriteAllText(pPath, strContent, objEnc)
 
         ' The "2" file holds the step-10 list. PrSubMkGmapKML reads it back only when pPath
         ' follows strSavePath & title & "_N.html", numbered from 0 without gaps.
-        strCntntx = PrFncMkGmapGpsData2()
+        strContent = PrFncMkGmapGpsData2()
         'Gmapのバック生成
-        File.WriteAllText(pPath & "2", strCntntx, itype)
+        File.WriteAllText(pPath & "2", strContent, objEnc)
 
-        strCntntx = Nothing
+        strContent = Nothing
 
         ' The loop ends only through Exit Do. When .Url is Nothing before any page has loaded, the
         ' exception sends the catch to load the fallback page, and then the whole block runs
@@ -469,15 +469,15 @@ Partial Public Class Frm_Main
                     If .Url.LocalPath <> IO.Path.Combine(PuFncAppPath(), "ApTemp", "isfv_op.html") Then
                         .Navigate("about:blank")
                     End If
-                    Dim intosFlg As System.OperatingSystem
-                    intosFlg = System.Environment.OSVersion
+                    Dim objOS As System.OperatingSystem
+                    objOS = System.Environment.OSVersion
                     ' The generated page is navigated to on NT version 6 or later and on Unix
                     ' (Mono). Earlier systems keep whatever page was already shown.
-                    If intosFlg.Platform = PlatformID.Unix Then
+                    If objOS.Platform = PlatformID.Unix Then
                         .Navigate(pPath)
-                    ElseIf intosFlg.Platform = PlatformID.Win32NT Then
+                    ElseIf objOS.Platform = PlatformID.Win32NT Then
                         'Win７対応
-                        If intosFlg.Version.Major >= 6 Then
+                        If objOS.Version.Major >= 6 Then
                             .Navigate(pPath)
                         End If
                     End If
@@ -497,12 +497,12 @@ Partial Public Class Frm_Main
     End Sub
 
     Private Sub PrSubMkGmapKML()
-        Dim itype As Encoding = Encoding.GetEncoding("shift_jis")
-        Dim strCntntx As String
+        Dim objEnc As Encoding = Encoding.GetEncoding("shift_jis")
+        Dim strContent As String
         Dim wkLpCnt As Integer
         Dim strfl As String
 
-        strCntntx = My.Resources.gmap_kml
+        strContent = My.Resources.gmap_kml
         wkLpCnt = 0
 
         Do Until 1 <> 1
@@ -511,7 +511,7 @@ Partial Public Class Frm_Main
             ' Parts are joined from _0 upward and stop at the first missing number, so a gap drops
             ' every later part. The KML on the desktop is overwritten each time.
             If System.IO.File.Exists(strfl) Then
-                strCntntx = strCntntx & System.IO.File.ReadAllText(strfl)
+                strContent = strContent & System.IO.File.ReadAllText(strfl)
             Else
                 Exit Do
             End If
@@ -519,64 +519,64 @@ Partial Public Class Frm_Main
             wkLpCnt = wkLpCnt + 1
         Loop
 
-        strCntntx = strCntntx & "</coordinates>" & vbCrLf & _
+        strContent = strContent & "</coordinates>" & vbCrLf & _
                                 "</LineString>" & vbCrLf & _
                                 "</Placemark>" & vbCrLf & _
                                 "</Document>" & vbCrLf & _
                                 "</kml>"
         strfl = System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory) & "\test.kml"
         'Kml(画面データ)の生成
-        File.WriteAllText(strfl, strCntntx, itype)
+        File.WriteAllText(strfl, strContent, objEnc)
 
     End Sub
 
     'Mapデータのベース作成
     Private Sub PrSubMkGmapJs(ByVal pPath As String)
-        Dim itype As Encoding = Encoding.GetEncoding("shift_jis")
-        Dim strCntntx As String
+        Dim objEnc As Encoding = Encoding.GetEncoding("shift_jis")
+        Dim strContent As String
 
-        strCntntx = "function onCt_Up() {" & vbCrLf & _
+        strContent = "function onCt_Up() {" & vbCrLf & _
                     "lpcnt = lpcnt + 2;" & vbCrLf & _
                     "return lpcnt;" & vbCrLf & _
                     "}"
-        File.WriteAllText(pPath, strCntntx, itype)
+        File.WriteAllText(pPath, strContent, objEnc)
 
-        strCntntx = Nothing
+        strContent = Nothing
 
     End Sub
     'Scriptの更新処理
-    Private Sub PrSubJsCnt_Renew(ByVal pPp As Integer, ByVal pDuration As Double)
-        Dim strCntntx As String
-        Dim strH As String, str1 As String
+    Private Sub PrSubJsCnt_Renew(ByVal pintPos As Integer, ByVal pDuration As Double)
+        Dim strContent As String
+        Dim strHead As String, strTail As String
 
 
-        strH = " function onCt_Up() {" & vbCrLf
-        str1 = "return lpcnt;" & vbCrLf & _
+        strHead = " function onCt_Up() {" & vbCrLf
+        strTail = "return lpcnt;" & vbCrLf & _
                 "}"
 
-        If pPp Mod 2 = 0 Then
+        If pintPos Mod 2 = 0 Then
             ' isfv.js is rewritten only on even positions, and only when the stored counter
-            ' differs from pPp * 2 + 8. The counter stops advancing once it reaches Fix(duration)
-            ' * 2 - 8. For example, pPp = 10 with a duration of 60.7 writes "lpcnt = 28;", and the
+            ' differs from pintPos * 2 + 8. The counter stops advancing once it reaches Fix(duration)
+            ' * 2 - 8. For example, pintPos = 10 with a duration of 60.7 writes "lpcnt = 28;", and the
             ' cap is 112. Once the counter is capped, each later even position rewrites the same
             ' value.
-            If intJsCounter <> pPp * 2 + 8 Then
-                If pPp >= CInt(pDuration) Then
+            If intJsCounter <> pintPos * 2 + 8 Then
+                If pintPos >= CInt(pDuration) Then
                     Exit Sub
                 End If
                 If intJsCounter < CInt(Fix(pDuration) * 2) - 8 Then
-                    intJsCounter = pPp * 2 + 8
+                    intJsCounter = pintPos * 2 + 8
                 End If
 
-                strCntntx = strH & vbCrLf & _
+                strContent = strHead & vbCrLf & _
                             "lpcnt = " & intJsCounter & ";" & vbCrLf & _
-                          str1
+                          strTail
 
-                File.WriteAllText(Sys.MkAvi.strSavePath & "\isfv.js", strCntntx)
+                File.WriteAllText(Sys.MkAvi.strSavePath & "\isfv.js", strContent)
 
-                strCntntx = Nothing
-                strH = Nothing
-                str1 = Nothing
+                strContent = Nothing
+                strHead = Nothing
+                strTail = Nothing
             End If
         End If
 
@@ -589,7 +589,7 @@ Partial Public Class Frm_Main
 
             If gblnWLine Then
                 If intfrmMainStatus < 3 Then
-                    PrSubWrLine_Now(intDrawCnt, e)
+                    PrSubWrLine_Now(fltDrawCnt, e)
                 End If
             End If
 
@@ -609,35 +609,35 @@ Partial Public Class Frm_Main
         Dim op As System.Drawing.Pen = New System.Drawing.Pen(Color.DimGray, 1)
         Dim posX As Single
         Dim posY As Integer
-        Dim wrcnt As Single
+        Dim fltLineX As Single
 
         ' Pixels per plot: CInt(8300 / plength) / 10, clamped to 1..10. For example, 100 plots
         ' give 8.3 px and a right edge of 100 * 8.3 + 30 = 860. 50 plots give 16.6, clamped to 10.
         ' 1000 plots give 0.8, which the lower clamp leaves alone.
-        gintGrStep = CInt(8300 / plength) / 10
-        If gintGrStep >= 10 Then
-            gintGrStep = 10
+        fltGrStep = CInt(8300 / plength) / 10
+        If fltGrStep >= 10 Then
+            fltGrStep = 10
         End If
-        If gintGrStep <= 0 Then
-            gintGrStep = 1
+        If fltGrStep <= 0 Then
+            fltGrStep = 1
         End If
 
-        posX = (plength * gintGrStep) + DEF_POSX_START
+        posX = (plength * fltGrStep) + DEF_POSX_START
 
         op.DashStyle = Drawing2D.DashStyle.Solid
         ' Grid rows every 10 px, with heavier lines at 10, 60 and 110.
         For posY = 0 To DEF_POSY_END Step 10
             e.Graphics.DrawLine(op, DEF_POSX_START, posY, posX, posY)
         Next
-        For wrcnt = DEF_POSX_START To 860 Step gintGrStep                 '枠の大きさ
-            If wrcnt >= posX Then
+        For fltLineX = DEF_POSX_START To 860 Step fltGrStep                 '枠の大きさ
+            If fltLineX >= posX Then
                 Exit For
             End If
             '外枠の表示
 
-            If CInt((wrcnt - 30.0) * 10) Mod CInt(gintGrStep * POSITIONBIAS) = 0 Then
+            If CInt((fltLineX - 30.0) * 10) Mod CInt(fltGrStep * POSITIONBIAS) = 0 Then
                 op.Brush = System.Drawing.Brushes.DimGray
-                e.Graphics.DrawLine(op, wrcnt, 0, wrcnt, DEF_POSY_END)
+                e.Graphics.DrawLine(op, fltLineX, 0, fltLineX, DEF_POSY_END)
             End If
             op.Brush = System.Drawing.Brushes.DarkCyan
         Next
@@ -651,16 +651,16 @@ Partial Public Class Frm_Main
         op.Dispose()
         op = Nothing
     End Sub
-    Private Sub PrSubWrLine_Now(ByVal pintDrawCnt As Single, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub PrSubWrLine_Now(ByVal pfltDrawCnt As Single, ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim op As System.Drawing.Pen = New System.Drawing.Pen(Color.White, 1)
 
         op.Brush = System.Drawing.Brushes.White
-        ' PrSubOuterFrame never leaves gintGrStep at 0, so the 5 px fallback applies only before
+        ' PrSubOuterFrame never leaves fltGrStep at 0, so the 5 px fallback applies only before
         ' the first frame is drawn. For example, count 40 at 8.3 px gives x = 362.
-        If gintGrStep <> 0 Then
-            e.Graphics.DrawLine(op, ((pintDrawCnt * gintGrStep)) + DEF_POSX_START, 0, ((pintDrawCnt * gintGrStep)) + DEF_POSX_START, DEF_POSY_END)
+        If fltGrStep <> 0 Then
+            e.Graphics.DrawLine(op, ((pfltDrawCnt * fltGrStep)) + DEF_POSX_START, 0, ((pfltDrawCnt * fltGrStep)) + DEF_POSX_START, DEF_POSY_END)
         Else
-            e.Graphics.DrawLine(op, ((pintDrawCnt * 5)) + DEF_POSX_START, 0, ((pintDrawCnt * 5)) + DEF_POSX_START, DEF_POSY_END)
+            e.Graphics.DrawLine(op, ((pfltDrawCnt * 5)) + DEF_POSX_START, 0, ((pfltDrawCnt * 5)) + DEF_POSX_START, DEF_POSY_END)
         End If
 
         op.Dispose()
@@ -669,35 +669,35 @@ Partial Public Class Frm_Main
     End Sub
 
     '//--------------------------------
-    Private Sub PrSubWrLine_Event(ByVal pintKind As Integer, ByVal pintDrawCnt As Single, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub PrSubWrLine_Event(ByVal pintKind As Integer, ByVal pfltPosX As Single, ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim op As System.Drawing.Pen = New System.Drawing.Pen(Color.White, 1)
-        Dim [of] As System.Drawing.Font = New System.Drawing.Font("MS UI Gothic", 10)
+        Dim myFont As System.Drawing.Font = New System.Drawing.Font("MS UI Gothic", 10)
 
-        ' Unlike PrSubWrLine_Now, pintDrawCnt is used directly as a pixel x here. The symbol sits
+        ' Unlike PrSubWrLine_Now, pfltPosX is used directly as a pixel x here. The symbol sits
         ' 5 px left of it, below the 110 px grid, and nothing is drawn before the frame has set
-        ' gintGrStep.
-        If gintGrStep <> 0 Then
+        ' fltGrStep.
+        If fltGrStep <> 0 Then
 
             Select Case pintKind
                 Case 0
                     op.Brush = System.Drawing.Brushes.LawnGreen
-                    e.Graphics.DrawString("★", [of], System.Drawing.Brushes.LawnGreen, pintDrawCnt - 5, 115)
+                    e.Graphics.DrawString("★", myFont, System.Drawing.Brushes.LawnGreen, pfltPosX - 5, 115)
                 Case 1
                     op.Brush = System.Drawing.Brushes.OrangeRed
-                    e.Graphics.DrawString("Ｇ", [of], System.Drawing.Brushes.OrangeRed, pintDrawCnt - 5, 115)
+                    e.Graphics.DrawString("Ｇ", myFont, System.Drawing.Brushes.OrangeRed, pfltPosX - 5, 115)
                 Case 2
                     op.Brush = System.Drawing.Brushes.OrangeRed
-                    e.Graphics.DrawString("Ｓ", [of], System.Drawing.Brushes.OrangeRed, pintDrawCnt - 5, 115)
+                    e.Graphics.DrawString("Ｓ", myFont, System.Drawing.Brushes.OrangeRed, pfltPosX - 5, 115)
                 Case Else
                     op.Brush = System.Drawing.Brushes.Orange
-                    e.Graphics.DrawString("▲", [of], System.Drawing.Brushes.Orange, pintDrawCnt - 5, 115)
+                    e.Graphics.DrawString("▲", myFont, System.Drawing.Brushes.Orange, pfltPosX - 5, 115)
             End Select
             op.DashStyle = Drawing2D.DashStyle.Dot
-            e.Graphics.DrawLine(op, pintDrawCnt, 0, pintDrawCnt, DEF_POSY_END)
+            e.Graphics.DrawLine(op, pfltPosX, 0, pfltPosX, DEF_POSY_END)
         End If
 
-        [of].Dispose()
-        [of] = Nothing
+        myFont.Dispose()
+        myFont = Nothing
         op.Dispose()
         op = Nothing
 

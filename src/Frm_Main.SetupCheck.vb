@@ -34,7 +34,7 @@ Partial Public Class Frm_Main
     '*   ‘ÎŸ ‰‡‚Ÿ ‚F Œ»İٕۈہ
     '**********************************************************************
     Private Function PrFncIniChkSetupData(pID As Integer, ByRef pKey As UInt32) As Boolean
-        Dim intwork As UInt32
+        Dim uintWork As UInt32
         Dim bytData() As Byte
         Dim bytwork As Byte
 
@@ -63,12 +63,12 @@ Partial Public Class Frm_Main
         ElseIf bytData(4) = 85 Then
             intAllDataClear = 1
         Else
-            intwork = &H11223344
-            If intwork <> BitConverter.ToUInt32(bytData, 504) Then
+            uintWork = &H11223344
+            If uintWork <> BitConverter.ToUInt32(bytData, 504) Then
                 GoTo ErrExitFunc
             End If
-            intwork = PrFncAddSum(bytData, 0, 508)
-            If intwork <> BitConverter.ToUInt32(bytData, 508) Then
+            uintWork = PrFncAddSum(bytData, 0, 508)
+            If uintWork <> BitConverter.ToUInt32(bytData, 508) Then
                 GoTo ErrExitFunc
             End If
 
@@ -76,30 +76,30 @@ Partial Public Class Frm_Main
                 GoTo ErrExitFunc
             End If
 
-            intwork = &H11223344
-            If intwork <> BitConverter.ToUInt32(bytData, 1016) Then
+            uintWork = &H11223344
+            If uintWork <> BitConverter.ToUInt32(bytData, 1016) Then
                 GoTo ErrExitFunc
             End If
-            intwork = PrFncAddSum(bytData, 512, 1020)
-            If intwork <> BitConverter.ToUInt32(bytData, 1020) Then
+            uintWork = PrFncAddSum(bytData, 512, 1020)
+            If uintWork <> BitConverter.ToUInt32(bytData, 1020) Then
                 GoTo ErrExitFunc
             End If
 
-            intwork = BitConverter.ToUInt32(bytData, 1012)
-            intwork = intwork Xor BitConverter.ToUInt32(bytData, 916)
-            intwork = intwork Xor BitConverter.ToUInt32(bytData, 712)
+            uintWork = BitConverter.ToUInt32(bytData, 1012)
+            uintWork = uintWork Xor BitConverter.ToUInt32(bytData, 916)
+            uintWork = uintWork Xor BitConverter.ToUInt32(bytData, 712)
             ' When intAllDataZero is 0, the caller's key must match the stored one or the function
             ' returns False with SetUp_PW unchanged. Otherwise the stored key is copied back
             ' through pKey.
             If intAllDataZero = 0 Then
-                If pKey <> intwork Then
+                If pKey <> uintWork Then
                     GoTo ExitFunc
                 End If
             Else
-                pKey = intwork
+                pKey = uintWork
             End If
 
-            SetUp_PW.PassKey = intwork
+            SetUp_PW.PassKey = uintWork
             bytwork = bytData(537)
             bytwork = bytwork Xor bytData(532)
             SetUp_PW.PWOnOff = bytwork Xor bytData(533)

@@ -10,7 +10,7 @@ Partial Public Class Frm_Main
 
         Dim intALLDataOK As Integer
 
-        Dim intRtn As UInteger
+        Dim uintKey As UInteger
 
         ' The tick runs once. The timer is re-enabled only when the card search is retried, and
         ' that runs this whole startup again.
@@ -59,19 +59,19 @@ Partial Public Class Frm_Main
                 Exit Sub
             End If
         End If
-        Dim long_SDSize As Integer
-        Dim long_SoftDrv As Integer
+        Dim intSdSize As Integer
+        Dim intDrvFree As Integer
 
         ' Both values are divided by 1048576 to give whole megabytes for the message, so
         ' 3221225472 becomes 3072. Startup stops when the first value is at least the second.
-        long_SDSize = CInt(CLng(PuFncGetDrvFree(Sys.strRootDir, 1S)) / (1024 * 1024))
-        long_SoftDrv = CInt(CLng(PuFncGetDrvFree(System.Windows.Forms.Application.StartupPath, 2S)) / (1024 * 1024))
+        intSdSize = CInt(CLng(PuFncGetDrvFree(Sys.strRootDir, 1S)) / (1024 * 1024))
+        intDrvFree = CInt(CLng(PuFncGetDrvFree(System.Windows.Forms.Application.StartupPath, 2S)) / (1024 * 1024))
 
-        If long_SDSize >= long_SoftDrv Then
+        If intSdSize >= intDrvFree Then
             MessageBox.Show("データを展開する為の空き容量が十分ではありません。" & vbCrLf & _
                             "ドライブ容量を空けるか、別ドライブからソフトを起動してください。" & vbCrLf & vbCrLf & _
-                            "SDカード容量          : " & long_SDSize & "MB" & vbCrLf & _
-                            "ソフト起動ドライブ容量: " & long_SoftDrv & "MB", "ＰＣハードディスク容量確認!!", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            "SDカード容量          : " & intSdSize & "MB" & vbCrLf & _
+                            "ソフト起動ドライブ容量: " & intDrvFree & "MB", "ＰＣハードディスク容量確認!!", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
             PrSubSetControlForExit()
 
@@ -99,9 +99,9 @@ Partial Public Class Frm_Main
         '           -3:パスワード入力中止
         intALLDataOK = 0
 
-        If PrFncIniChkSystem(0S, intRtn) = True Then '取得したかどうか
+        If PrFncIniChkSystem(0S, uintKey) = True Then '取得したかどうか
 
-            If PrFncIniChkSetupData(0S, intRtn) = True Then '全データを取得してきたかどうか
+            If PrFncIniChkSetupData(0S, uintKey) = True Then '全データを取得してきたかどうか
 
                 PicWait.Visible = False
 
@@ -706,17 +706,17 @@ Partial Public Class Frm_Main
 
         Dim strHtml As String '0.8.14.2 2009/06/19 Add
         Dim fi As System.IO.FileInfo
-        Dim h_length As Long
+        Dim lngHtmlLength As Long
         Dim waitTime As Integer
         strHtml = Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & Sys.MkAvi.intSaveNo & ".html"
         gblnWLine = True
         fi = New System.IO.FileInfo(strHtml)
-        h_length = fi.Length
+        lngHtmlLength = fi.Length
         ' The wait grows with the HTML file size, one 800 ms step per started 5120 bytes. For
         ' example, 12000 bytes gives 12000 \ 5120 + 1 = 3 steps, or 2400 ms, and an empty file
         ' still waits 800 ms. FileInfo.Length throws FileNotFoundException if the file does not
         ' exist.
-        waitTime = (h_length \ 5120) + 1
+        waitTime = (lngHtmlLength \ 5120) + 1
         System.Threading.Thread.Sleep(waitTime * 800)
 
         '▼ディレイタイムはいらない

@@ -105,14 +105,8 @@ Partial Public Class Frm_Main
     Private ToolTip1 As ToolTip
 
     Private DspSet As MainDspData       '表示を行うか？画面
-    ''' <summary>
-    ''' This is declared Single, so it can hold fractional values.
-    ''' </summary>
-    Private intDrawCnt As Single        'グラフ表示用のカウンタ（厳密には、グラフ表示開始行）
-    ''' <summary>
-    ''' This is declared Single, so it can hold fractional values.
-    ''' </summary>
-    Private gintGrStep As Single        '計測タイル数
+    Private fltDrawCnt As Single        'グラフ表示用のカウンタ（厳密には、グラフ表示開始行）
+    Private fltGrStep As Single         '計測タイル数
     Private gblnWLine As Boolean        'MainLineがある場合、２行表示にする
     Private intTotalTime As Integer     'トータル記録時間
     ''' <summary>

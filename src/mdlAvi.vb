@@ -99,9 +99,9 @@ Module mdlAvi
     Private Const DEF_HOF_SAFCNT As Integer = 211
     Private Const DEF_HOF_SHOCNT As Integer = 212
     Private Const DEF_HOF_SWTCNT As Integer = 213
-    Private Const DEF_HOF_SAFCTD As Integer = 96
-    Private Const DEF_HOF_SHOCTD As Integer = 97
-    Private Const DEF_HOF_SWTCTD As Integer = 98
+    Private Const DEF_JCM_SAFCTD As Integer = 96
+    Private Const DEF_JCM_SHOCTD As Integer = 97
+    Private Const DEF_JCM_SWTCTD As Integer = 98
 
 
     Private Const DEF_JCM_ENCTIM As Integer = 8
@@ -147,7 +147,7 @@ Module mdlAvi
         Dim strAppDir As String   '' アプリケーションディレクトリ
 
         Dim intMaxFileNo As Integer   '' データファイルの最大数
-        Dim intFistChapter As Integer '' 先頭チャプター番号
+        Dim intFirstChapter As Integer '' 先頭チャプター番号
         Dim intCountChapter As Integer   '' チャプター数
 
         Dim structFileNo() As SysFileNo    '' ファイル一覧テーブル
@@ -317,7 +317,7 @@ Module mdlAvi
         Dim j As Integer          '' chapter No
 
         Sys.intMaxFileNo = CInt(BitConverter.ToInt32(pbytData, 4))
-        Sys.intFistChapter = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_CPOLD))
+        Sys.intFirstChapter = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_CPOLD))
         Sys.intCountChapter = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_CPCNT))
 
         ReDim Sys.structFileNo(Sys.intCountChapter - 1)
@@ -328,7 +328,7 @@ Module mdlAvi
         Sys.structIdxAdr = Nothing
         Sys.structJpgSiz = Nothing
 
-        j = Sys.intFistChapter
+        j = Sys.intFirstChapter
         intAdr = 0
         For i = 0 To Sys.intCountChapter - 1
             Dim strDirectory As String
@@ -438,7 +438,7 @@ Module mdlAvi
 
     Private Sub PrSubSetSysData_Trg(ByVal pbytData() As Byte, ByVal pintID As Integer)
         Dim intStart As Integer
-        Dim intNaxNo As Integer
+        Dim intMaxNo As Integer
         Dim intLopNo As Integer
         Dim intStD As Integer
         Dim i As Integer
@@ -455,7 +455,7 @@ Module mdlAvi
         End If
 
         Sys.intMaxFileNo = 0
-        Sys.intFistChapter = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPOLD))
+        Sys.intFirstChapter = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPOLD))
         Sys.intCountChapter = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPCNT))
 
         ReDim Sys.structFileNo(Sys.intCountChapter - 1)
@@ -469,11 +469,11 @@ Module mdlAvi
         ReDim Sys.intMkComp(Sys.intCountChapter - 1)
         ReDim Sys.intMkSaveNo(Sys.intCountChapter - 1)
 
-        intStart = Sys.intFistChapter
+        intStart = Sys.intFirstChapter
         If pintID = 1 Then
-            intNaxNo = DEF_SOF_DTMAX - 1
+            intMaxNo = DEF_SOF_DTMAX - 1
         Else
-            intNaxNo = DEF_EOF_DTMAX - 1
+            intMaxNo = DEF_EOF_DTMAX - 1
         End If
 
         For i = 0 To Sys.intCountChapter - 1
@@ -506,7 +506,7 @@ Module mdlAvi
 
             Sys.intMkComp(i) = 0
             Sys.intMkSaveNo(i) = 0
-            If intStart = intNaxNo Then
+            If intStart = intMaxNo Then
                 intStart = 0
             Else
                 intStart += 1
@@ -518,9 +518,9 @@ Module mdlAvi
 
     Public Function PuFncGetJpg(ByVal pPath As String) As String
         Dim bytData() As Byte = Nothing
-        Dim bytDat2() As Byte
+        Dim bytJpg() As Byte
         Dim intCount As Integer
-        Dim stDateTime As String = Nothing
+        Dim strDateTime As String = Nothing
 
         Try
             Dim fsRead As New IO.FileStream(pPath, IO.FileMode.Open, IO.FileAccess.Read)
@@ -533,34 +533,34 @@ Module mdlAvi
         End Try
 
         intCount = II4Int(bytData, DEF_HOF_JPGSIZ)
-        ReDim bytDat2(intCount)
+        ReDim bytJpg(intCount)
 
         intCount = II4Int(bytData, DEF_HOF_JPGSTA)
-        Buffer.BlockCopy(bytData, intCount + DEF_LEN_HEADER + 4, bytDat2, 0, UBound(bytDat2))
+        Buffer.BlockCopy(bytData, intCount + DEF_LEN_HEADER + 4, bytJpg, 0, UBound(bytJpg))
         If bytData(DEF_EOF_JPGTR) = &H2 Then
-            stDateTime = CStr(BitConverter.ToInt16(bytData, DEF_HOF_JPGTIM))
+            strDateTime = CStr(BitConverter.ToInt16(bytData, DEF_HOF_JPGTIM))
             For intCount = 0 To 4
-                stDateTime = stDateTime & Dec2(bytData(DEF_EOF_JPGED + intCount))
+                strDateTime = strDateTime & Dec2(bytData(DEF_EOF_JPGED + intCount))
             Next
         Else
-            stDateTime = "00000000000000"
+            strDateTime = "00000000000000"
             Do
-                If Dir(Sys.strAppDir & DEF_DIR_TMP & stDateTime & ".jpg", FileAttribute.Normal) = Nothing Then
+                If Dir(Sys.strAppDir & DEF_DIR_TMP & strDateTime & ".jpg", FileAttribute.Normal) = Nothing Then
                     Exit Do
                 Else
-                    stDateTime = Right("00000000000000" & CStr(Val(stDateTime) + 1), 14)
+                    strDateTime = Right("00000000000000" & CStr(Val(strDateTime) + 1), 14)
                 End If
             Loop
         End If
 
-        IO.File.WriteAllBytes(Sys.strAppDir & DEF_DIR_TMP & stDateTime & ".jpg", bytDat2)
-        PuFncGetJpg = stDateTime
+        IO.File.WriteAllBytes(Sys.strAppDir & DEF_DIR_TMP & strDateTime & ".jpg", bytJpg)
+        PuFncGetJpg = strDateTime
 
-        stDateTime = Nothing
+        strDateTime = Nothing
         bytData = Nothing
-        bytDat2 = Nothing
+        bytJpg = Nothing
         bytData = Nothing
-        bytDat2 = Nothing
+        bytJpg = Nothing
     End Function
 
     ' **************************************************
@@ -571,9 +571,9 @@ Module mdlAvi
     ' **************************************************
     Public Function PuFncGetJpg_Trg(ByVal pPath As String, ByVal pNo As Integer) As String
         Dim bytData() As Byte
-        Dim bytDat2() As Byte
+        Dim bytJpg() As Byte
         Dim intCount As Integer
-        Dim stDateTime As String = Nothing
+        Dim strDateTime As String = Nothing
 
         bytData = Nothing
         Try
@@ -582,34 +582,34 @@ Module mdlAvi
             End
         End Try
 
-        ReDim bytDat2(Sys.structJpgSiz(pNo).intEvtNo)
+        ReDim bytJpg(Sys.structJpgSiz(pNo).intEvtNo)
 
         intCount = BitConverter.ToInt32(bytData, &H58)
-        Buffer.BlockCopy(bytData, Sys.structOfsAdr(pNo).intEvtNo + DEF_LEN_AVIHEAD + 8, bytDat2, 0, UBound(bytDat2))
-        If bytDat2(&H64) = &H2 Then
-            stDateTime = CStr(BitConverter.ToInt16(bytDat2, &H66))
+        Buffer.BlockCopy(bytData, Sys.structOfsAdr(pNo).intEvtNo + DEF_LEN_AVIHEAD + 8, bytJpg, 0, UBound(bytJpg))
+        If bytJpg(&H64) = &H2 Then
+            strDateTime = CStr(BitConverter.ToInt16(bytJpg, &H66))
             For intCount = 0 To 4
-                stDateTime = stDateTime & Dec2(bytDat2(&H68 + intCount))
+                strDateTime = strDateTime & Dec2(bytJpg(&H68 + intCount))
             Next
         Else
-            stDateTime = "00000000000000"
+            strDateTime = "00000000000000"
             Do
-                If Dir(Sys.strAppDir & DEF_DIR_TMP & stDateTime & ".jpg", FileAttribute.Normal) = Nothing Then
+                If Dir(Sys.strAppDir & DEF_DIR_TMP & strDateTime & ".jpg", FileAttribute.Normal) = Nothing Then
                     Exit Do
                 Else
-                    stDateTime = Right("00000000000000" & CStr(Val(stDateTime) + 1), 14)
+                    strDateTime = Right("00000000000000" & CStr(Val(strDateTime) + 1), 14)
                 End If
             Loop
         End If
 
-        IO.File.WriteAllBytes(Sys.strAppDir & DEF_DIR_TMP & stDateTime & ".jpg", bytDat2)
-        PuFncGetJpg_Trg = stDateTime
+        IO.File.WriteAllBytes(Sys.strAppDir & DEF_DIR_TMP & strDateTime & ".jpg", bytJpg)
+        PuFncGetJpg_Trg = strDateTime
 
-        stDateTime = Nothing
+        strDateTime = Nothing
         bytData = Nothing
-        bytDat2 = Nothing
+        bytJpg = Nothing
         bytData = Nothing
-        bytDat2 = Nothing
+        bytJpg = Nothing
     End Function
 
     Public Function PuFncGetAllFrame(ByVal pPath As String) As Integer
@@ -617,11 +617,11 @@ Module mdlAvi
         Dim intAll As Integer = 0
 
         Try
-            Dim fsRead1 As New IO.FileStream(pPath, IO.FileMode.Open, IO.FileAccess.Read)
+            Dim fsRead As New IO.FileStream(pPath, IO.FileMode.Open, IO.FileAccess.Read)
 
             ReDim bytData(DEF_HOF_BUFSIZ)
-            fsRead1.Read(bytData, 0, bytData.Length)
-            fsRead1.Close()
+            fsRead.Read(bytData, 0, bytData.Length)
+            fsRead.Close()
         Catch ex As Exception
             End
         End Try
@@ -801,8 +801,8 @@ Module mdlAvi
     End Sub
 
     Private Function PrFncSetHeader(ByVal pArr() As Byte, ByRef pAvi() As Byte) As Integer
-        Dim avih() As Byte
-        Dim stream(4) As Byte
+        Dim bytAviHead() As Byte
+        Dim bytJunk(4) As Byte
         Dim intTmp1 As Integer
         Dim intTmp2 As Integer
 
@@ -810,9 +810,9 @@ Module mdlAvi
         If pAvi Is Nothing Then
             ReDim pAvi(DEF_AVI_FILE_SIZE - 1)
 
-            avih = My.Resources.AviHeader
+            bytAviHead = My.Resources.AviHeader
 
-            Buffer.BlockCopy(avih, 0, pAvi, 0, DEF_LEN_HEADER)
+            Buffer.BlockCopy(bytAviHead, 0, pAvi, 0, DEF_LEN_HEADER)
             Buffer.BlockCopy(pArr, &H3C, pAvi, 4, 4)
             Buffer.BlockCopy(pArr, &H40, pAvi, 32, 4)
             Buffer.BlockCopy(pArr, &H40, pAvi, 128, 4)
@@ -837,8 +837,8 @@ Module mdlAvi
                     pAvi(i) = 0
                 Next
 
-                stream = System.Text.Encoding.GetEncoding("Shift_JIS").GetBytes("JUNK")
-                Buffer.BlockCopy(stream, 0, pAvi, DEF_HOF_SHOCNT, 4)
+                bytJunk = System.Text.Encoding.GetEncoding("Shift_JIS").GetBytes("JUNK")
+                Buffer.BlockCopy(bytJunk, 0, pAvi, DEF_HOF_SHOCNT, 4)
 
                 pAvi(&HD8) = DEF_AOF_CPPMT
                 pAvi(&HD9) = 1
@@ -1136,39 +1136,39 @@ Module mdlAvi
     End Sub
 
     Private Sub PrSubMkSubData(ByVal pPath As String)
-        Dim stWrtDat(13) As Byte
+        Dim bytWrtDat(13) As Byte
         Dim strPath As String
         Dim intExIdx As Integer
-        Dim bytTmp1() As Byte
+        Dim bytFps() As Byte
 
         intExIdx = pPath.IndexOf(".dat")
         strPath = pPath.Substring(0, intExIdx)
         strPath &= ".bas"
 
         ' 記録モード　通常or高画質 (0 - 3)
-        stWrtDat(0) = CByte(Sys.MkAvi.intRecMode)
+        bytWrtDat(0) = CByte(Sys.MkAvi.intRecMode)
         ' 加速度符号化定数　前後(x軸)
-        stWrtDat(1) = CByte(HdGraph.intGMax_X)
+        bytWrtDat(1) = CByte(HdGraph.intGMax_X)
         ' 加速度符号化定数　左右(Y軸)
-        stWrtDat(2) = CByte(HdGraph.intGMax_Y)
+        bytWrtDat(2) = CByte(HdGraph.intGMax_Y)
         ' 加速度符号化定数　上下(Z軸)
-        stWrtDat(3) = CByte(HdGraph.intGMax_Z)
+        bytWrtDat(3) = CByte(HdGraph.intGMax_Z)
         ' 録画上書き情報
-        stWrtDat(4) = CByte(Sys.MkAvi.intOverWrite)
+        bytWrtDat(4) = CByte(Sys.MkAvi.intOverWrite)
         ' 予備
-        stWrtDat(5) = &H0
+        bytWrtDat(5) = &H0
 
         ' 平均フレームレートfps
-        bytTmp1 = BitConverter.GetBytes(Sys.MkAvi.dblFramerate)
-        Buffer.BlockCopy(bytTmp1, 0, stWrtDat, 6, bytTmp1.Length)
+        bytFps = BitConverter.GetBytes(Sys.MkAvi.dblFramerate)
+        Buffer.BlockCopy(bytFps, 0, bytWrtDat, 6, bytFps.Length)
 
 
-        IO.File.WriteAllBytes(strPath, stWrtDat)
+        IO.File.WriteAllBytes(strPath, bytWrtDat)
 
-        stWrtDat = Nothing
-        stWrtDat = Nothing
-        bytTmp1 = Nothing
-        bytTmp1 = Nothing
+        bytWrtDat = Nothing
+        bytWrtDat = Nothing
+        bytFps = Nothing
+        bytFps = Nothing
 
     End Sub
 
@@ -1388,9 +1388,9 @@ Module mdlAvi
                                          JpgComm(intCount).intSenZ_G * _
                                          JpgComm(intCount).intSenZ_G)))
 
-            JpgComm(intCount).intSfEvCnt = CInt(pbytdata(pintstart + DEF_HOF_SAFCTD))
-            JpgComm(intCount).intShckCnt = CInt(pbytdata(pintstart + DEF_HOF_SHOCTD))
-            JpgComm(intCount).intSwEvCnt = CInt(pbytdata(pintstart + DEF_HOF_SWTCTD))
+            JpgComm(intCount).intSfEvCnt = CInt(pbytData(pintStart + DEF_JCM_SAFCTD))
+            JpgComm(intCount).intShckCnt = CInt(pbytData(pintStart + DEF_JCM_SHOCTD))
+            JpgComm(intCount).intSwEvCnt = CInt(pbytData(pintStart + DEF_JCM_SWTCTD))
 
             If pbytdata((pintstart + DEF_JCM_GPSIDO) - 4) = 1 Then
                 JpgComm(intCount).strGpsido_G = PrFncConvGpsData( _
@@ -1615,7 +1615,7 @@ L0:
     ' *    戻値 :
     ' *    機能説明 : 基本はＪＰＥＧエクサイフからとる。
     ' **************************************************
-    Public Function PuFncMkAviKmlData(ByVal pPath As String, ByVal pSavePath1 As String, ByVal pSavePath2 As String, ByVal pTime As Integer, ByVal pNo As Integer) As Integer
+    Public Function PuFncMkAviKmlData(ByVal pPath As String, ByVal pSrtPath As String, ByVal pKmlPath As String, ByVal pTime As Integer, ByVal pMode As Integer) As Integer
         Dim bytTmp() As Byte
         Dim enc As System.Text.Encoding = System.Text.Encoding.GetEncoding("shift_jis")
 
@@ -1639,7 +1639,7 @@ L0:
         Dim strSenX As String
         Dim strSenY As String
         Dim strSenZ As String
-        Dim strNxtTime As String
+        Dim strStartTime As String
 
         Dim strWork As String
         Dim strWork2 As String
@@ -1690,7 +1690,7 @@ L0:
             strSenY = "Y: " & (CSng(bytTmp(intStart1 + DEF_JCM_ACSENY) / 100)).ToString("0.00") & " G"
             strSenZ = "Z: " & (CSng(bytTmp(intStart1 + DEF_JCM_ACSENZ) / 100)).ToString("0.00") & " G"
 
-            strNxtTime = strTime
+            strStartTime = strTime
 
             intTime += 1
 
@@ -1702,7 +1702,7 @@ L0:
 
             strWork = _
                 strWork & intTime.ToString & vbCrLf & _
-                        strNxtTime & " --> " & strTime & vbCrLf & _
+                        strStartTime & " --> " & strTime & vbCrLf & _
                         strDate & vbCrLf & _
                         strSpeed & vbCrLf & _
                         strSenX & "  " & strSenY & "  " & strSenZ & vbCrLf & vbCrLf
@@ -1722,17 +1722,17 @@ L0:
             My.Application.DoEvents()
         Loop
 
-        If pNo = 0 Then
-            IO.File.WriteAllText(pSavePath1, strWork, enc)
-            IO.File.WriteAllText(pSavePath2, strWork2, enc)
+        If pMode = 0 Then
+            IO.File.WriteAllText(pSrtPath, strWork, enc)
+            IO.File.WriteAllText(pKmlPath, strWork2, enc)
         Else
-            IO.File.AppendAllText(pSavePath1, strWork, enc)
-            IO.File.AppendAllText(pSavePath2, strWork2, enc)
+            IO.File.AppendAllText(pSrtPath, strWork, enc)
+            IO.File.AppendAllText(pKmlPath, strWork2, enc)
         End If
         bytTmp = Nothing
         bytTmp = Nothing
         strWork = Nothing
-        strNxtTime = Nothing
+        strStartTime = Nothing
         strTime = Nothing
         strWork2 = Nothing
 
@@ -1750,37 +1750,37 @@ L0:
         Dim j As Integer
         Dim intTime As Integer
 
-        Dim strPath1 As String
-        Dim strPath2 As String
-        Dim strPath3 As String
+        Dim strDatPath As String
+        Dim strSrtPath As String
+        Dim strKmlPath As String
 
         ' datパス
-        strPath1 = Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pintStart.ToString & ".dat"
+        strDatPath = Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pintStart.ToString & ".dat"
         ' srtパス
-        strPath2 = pstrSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pstrSaveFName & ".srt"
+        strSrtPath = pstrSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pstrSaveFName & ".srt"
         ' kmlパス
-        strPath3 = pstrSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pstrSaveFName & ".kml"
+        strKmlPath = pstrSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pstrSaveFName & ".kml"
 
         i = 0
         intTime = 0
         For j = 0 To 8
             ' datファイル読み込み 返り値
-            intTime = PuFncMkAviKmlData(strPath1, strPath2, strPath3, intTime, j)
+            intTime = PuFncMkAviKmlData(strDatPath, strSrtPath, strKmlPath, intTime, j)
 
             If (pintStart + j) >= pintEnd Then Exit For
 
-            strPath1 = Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & (pintStart + i + 1).ToString & ".dat"
-            If Exists(strPath1) = False Then
+            strDatPath = Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & (pintStart + i + 1).ToString & ".dat"
+            If Exists(strDatPath) = False Then
                 Exit For
             End If
             i += 1
         Next
 
-        Call PrSubMkGmapKML(strPath3)
+        Call PrSubMkGmapKML(strKmlPath)
 
-        strPath1 = Nothing
-        strPath2 = Nothing
-        strPath3 = Nothing
+        strDatPath = Nothing
+        strSrtPath = Nothing
+        strKmlPath = Nothing
     End Sub
 
 #End Region

@@ -64,9 +64,9 @@ Module mdlFileCtrl
     '----------------------------------------------------------------
     Public Sub Eject(ByVal pDrive As String)
         Dim hDrv As IntPtr = CreateFile("\\.\" & pDrive, GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        Dim intRet As Integer
+        Dim intBytesReturned As Integer
 
-        DeviceIoControl(hDrv, IOCTL_STORAGE_EJECT_MEDIA, IntPtr.Zero, 0, IntPtr.Zero, 0, intRet, IntPtr.Zero)
+        DeviceIoControl(hDrv, IOCTL_STORAGE_EJECT_MEDIA, IntPtr.Zero, 0, IntPtr.Zero, 0, intBytesReturned, IntPtr.Zero)
         CloseHandle(hDrv)
     End Sub
 

@@ -128,7 +128,7 @@ Public Class PlaybackTests
             Assert.False(dsp().blnG_X)
             click(10, 105)
             Assert.True(dsp().blnG_C)
-            Dim stepPx As Single = CSng(ui.Field("gintGrStep"))
+            Dim stepPx As Single = CSng(ui.Field("fltGrStep"))
             click(CInt(30 + 2 * stepPx), 50)
             Assert.Equal(2.0, Position(ui), 1)
         End Using
