@@ -1595,31 +1595,31 @@ Friend Class FrmConfig
         '//　工場出荷時の設定に戻す
         '//-------------------------------------------------------------------------------
         Dim ii As Integer
-        Me.bytSetUp_Update(4) = &H55
-        Me.bytSetUp_Update(5) = &H55
-        Me.bytSetUp_Update(6) = &H55
-        Me.bytSetUp_Update(7) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCDCLR) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCSCHG) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCPCHG) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCINIT) = &H55
 
-        For ii = 404 To 450
+        For ii = DEF_UOF_OILODO To 450
             Me.bytSetUp_Update(ii) = 0
         Next
 
-        Me.bytSetUp_Update(410) = 8
-        Me.bytSetUp_Update(464) = 4
-        Me.bytSetUp_Update(465) = 5
-        Me.bytSetUp_Update(466) = 1
-        Me.bytSetUp_Update(467) = 1
-        Me.bytSetUp_Update(468) = 0
-        Me.bytSetUp_Update(469) = 1
-        Me.bytSetUp_Update(470) = 0
-        Me.bytSetUp_Update(471) = 0
+        Me.bytSetUp_Update(DEF_UOF_CARPUL) = 8
+        Me.bytSetUp_Update(DEF_UOF_SHKLEV) = 4
+        Me.bytSetUp_Update(DEF_UOF_VOLSET) = 5
+        Me.bytSetUp_Update(DEF_UOF_SRECON) = 1
+        Me.bytSetUp_Update(DEF_UOF_RECMOD) = 1
+        Me.bytSetUp_Update(DEF_UOF_SAFEST) = 0
+        Me.bytSetUp_Update(DEF_UOF_SAFELV) = 1
+        Me.bytSetUp_Update(DEF_UOF_ECOMOD) = 0
+        Me.bytSetUp_Update(DEF_UOF_GPSANA) = 0
 
-        Me.bytSetUp_Update(472) = 0
-        Me.bytSetUp_Update(473) = 0
-        Me.bytSetUp_Update(474) = 0
-        Me.bytSetUp_Update(475) = 1
-        Me.bytSetUp_Update(476) = 8
-        Me.bytSetUp_Update(477) = 0
+        Me.bytSetUp_Update(DEF_UOF_OILCHG) = 0
+        Me.bytSetUp_Update(DEF_UOF_12TSET) = 0
+        Me.bytSetUp_Update(DEF_UOF_LEDSET) = 0
+        Me.bytSetUp_Update(DEF_UOF_ALLREC) = 1
+        Me.bytSetUp_Update(DEF_UOF_CPULST) = 8
+        Me.bytSetUp_Update(DEF_UOF_SPDALM) = 0
 
         intDspAbort = 2
         Me.intCloseNo = 2
@@ -1631,7 +1631,7 @@ Friend Class FrmConfig
         '//-------------------------------------------------------------------------------
         '//　録画データのみ消去
         '//-------------------------------------------------------------------------------
-        Me.bytSetUp_Update(4) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCDCLR) = &H55
         intDspAbort = 1
         Me.intCloseNo = 1
         Me.Close()
@@ -1642,8 +1642,8 @@ Friend Class FrmConfig
         '//-------------------------------------------------------------------------------
         '//　パスワードＮＧサブ処理
         '//-------------------------------------------------------------------------------
-        Me.bytSetUp_Update(4) = &H55
-        Me.bytSetUp_Update(6) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCDCLR) = &H55
+        Me.bytSetUp_Update(DEF_UOF_PCPCHG) = &H55
         Me.intCloseNo = 3
         Me.Close()
         ' Mono ignores Close while another modal form (FrmID) is the active one; the closing, which

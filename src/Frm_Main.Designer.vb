@@ -398,7 +398,7 @@ Partial Class Frm_Main
         Me.RadioButton2.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.RadioButton2.ForeColor = System.Drawing.SystemColors.Control
         Me.RadioButton2.ImageAlign = System.Drawing.ContentAlignment.TopCenter
-        Me.RadioButton2.Location = New System.Drawing.Point(DEF_POSX_START, 3)
+        Me.RadioButton2.Location = New System.Drawing.Point(30, 3)
         Me.RadioButton2.Name = "RadioButton2"
         Me.RadioButton2.Size = New System.Drawing.Size(102, 22)
         Me.RadioButton2.TabIndex = 1
@@ -450,7 +450,7 @@ Partial Class Frm_Main
         Me.Label4.AutoSize = True
         Me.Label4.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Label4.ForeColor = System.Drawing.SystemColors.Control
-        Me.Label4.Location = New System.Drawing.Point(DEF_POSX_START, 391)
+        Me.Label4.Location = New System.Drawing.Point(30, 391)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(0, 13)
         Me.Label4.TabIndex = 9
@@ -473,7 +473,7 @@ Partial Class Frm_Main
         '
         'PictureBox4
         '
-        Me.PictureBox4.Location = New System.Drawing.Point(DEF_POSX_START, 233)
+        Me.PictureBox4.Location = New System.Drawing.Point(30, 233)
         Me.PictureBox4.Name = "PictureBox4"
         Me.PictureBox4.Size = New System.Drawing.Size(196, 140)
         Me.PictureBox4.TabIndex = 6
@@ -512,7 +512,7 @@ Partial Class Frm_Main
         Me.Label1.AutoSize = True
         Me.Label1.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Label1.ForeColor = System.Drawing.SystemColors.Control
-        Me.Label1.Location = New System.Drawing.Point(DEF_POSX_START, 192)
+        Me.Label1.Location = New System.Drawing.Point(30, 192)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(0, 13)
         Me.Label1.TabIndex = 2
@@ -527,7 +527,7 @@ Partial Class Frm_Main
         '
         'PictureBox1
         '
-        Me.PictureBox1.Location = New System.Drawing.Point(DEF_POSX_START, 41)
+        Me.PictureBox1.Location = New System.Drawing.Point(30, 41)
         Me.PictureBox1.Name = "PictureBox1"
         Me.PictureBox1.Size = New System.Drawing.Size(196, 140)
         Me.PictureBox1.TabIndex = 0

@@ -9,7 +9,7 @@ Partial Public Class Frm_Main
 
         Dim myFont As New Font("MS UI Gothic", 9)  'フォント
         Dim intNo, intGMax As Integer, myPen As New Pen(Color.SpringGreen, 1.5)
-        Dim fltScale As Single, fltWork1, fltWork2 As Single, fltYaxis As Single
+        Dim fltScale As Single, fltWork2 As Single
         Dim blnFlg As Boolean
 
         ' The scale follows the largest of the X, Y and Z maxima, and the C channel never affects
@@ -75,10 +75,9 @@ Partial Public Class Frm_Main
         myPen.DashStyle = Drawing2D.DashStyle.Solid
 
         intNo = 0
-        fltYaxis = 30.0
         ' Each step draws a segment from sample intNo to intNo + 2, so only every second JpgComm
         ' entry becomes a vertex.
-        For fltWork2 = fltYaxis To 860 Step fltGrStep
+        For fltWork2 = DEF_POSX_START To DEF_POSX_END Step fltGrStep
             If DbDurat(mstrFileName) > 0 Then
                 ' intNo \ 2 counts the plotted points. With a duration of 30, the last segment
                 ' starts at intNo 60.
@@ -721,7 +720,7 @@ Partial Public Class Frm_Main
     ''' Checks one video header. Bit &amp;H80 of the first word must be set; a zero word is not
     ''' accepted here. The Int32 at offset 56 must equal pFNo, and the sum must be at 508. When pFlg
     ''' is True, the key at offset 24 is captured; otherwise it must match pKey. For file 123 the
-    ''' name is "23.dat" in folder Int(123 / POSITIONBIAS).
+    ''' name is "23.dat" in folder Int(123 / 100).
     ''' </summary>
     Private Function PrFncIniChkAviData(ByVal pFNo As Integer, ByVal pFlg As Boolean, ByRef pKey As UInteger) As Boolean
 
@@ -730,7 +729,7 @@ Partial Public Class Frm_Main
         Dim ex As Exception
 
         Dim FncReturn As Boolean = False
-        strPath = Sys.strRootDir + CStr(Int(pFNo / POSITIONBIAS)) + "\" + CStr(Int(pFNo Mod 100)) + ".dat"
+        strPath = Sys.strRootDir + CStr(Int(pFNo / 100)) + "\" + CStr(Int(pFNo Mod 100)) + ".dat"
         ' Any open or read failure, such as a missing file, yields False.
         Try
             fStrm = New FileStream(strPath, FileMode.Open, FileAccess.Read)

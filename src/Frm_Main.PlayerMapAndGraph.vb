@@ -626,18 +626,18 @@ Partial Public Class Frm_Main
 
         op.DashStyle = Drawing2D.DashStyle.Solid
         ' Grid rows every 10 px, with heavier lines at 10, 60 and 110.
-        For posY = 0 To DEF_POSY_END Step 10
+        For posY = DEF_POSY_START To DEF_POSY_END Step 10
             e.Graphics.DrawLine(op, DEF_POSX_START, posY, posX, posY)
         Next
-        For fltLineX = DEF_POSX_START To 860 Step fltGrStep                 '枠の大きさ
+        For fltLineX = DEF_POSX_START To DEF_POSX_END Step fltGrStep                 '枠の大きさ
             If fltLineX >= posX Then
                 Exit For
             End If
             '外枠の表示
 
-            If CInt((fltLineX - 30.0) * 10) Mod CInt(fltGrStep * POSITIONBIAS) = 0 Then
+            If CInt((fltLineX - 30.0) * 10) Mod CInt(fltGrStep * 100.0R) = 0 Then
                 op.Brush = System.Drawing.Brushes.DimGray
-                e.Graphics.DrawLine(op, fltLineX, 0, fltLineX, DEF_POSY_END)
+                e.Graphics.DrawLine(op, fltLineX, DEF_POSY_START, fltLineX, DEF_POSY_END)
             End If
             op.Brush = System.Drawing.Brushes.DarkCyan
         Next
@@ -645,8 +645,8 @@ Partial Public Class Frm_Main
         op.DashStyle = Drawing2D.DashStyle.Solid
         e.Graphics.DrawLine(op, DEF_POSX_START, 10, posX, 10)
         e.Graphics.DrawLine(op, DEF_POSX_START, 60, posX, 60)
-        e.Graphics.DrawLine(op, DEF_POSX_START, 110, posX, 110)
-        e.Graphics.DrawLine(op, DEF_POSX_START, 0, DEF_POSX_START, DEF_POSY_END)
+        e.Graphics.DrawLine(op, DEF_POSX_START, DEF_POSY_END, posX, DEF_POSY_END)
+        e.Graphics.DrawLine(op, DEF_POSX_START, DEF_POSY_START, DEF_POSX_START, DEF_POSY_END)
 
         op.Dispose()
         op = Nothing
@@ -658,9 +658,9 @@ Partial Public Class Frm_Main
         ' PrSubOuterFrame never leaves fltGrStep at 0, so the 5 px fallback applies only before
         ' the first frame is drawn. For example, count 40 at 8.3 px gives x = 362.
         If fltGrStep <> 0 Then
-            e.Graphics.DrawLine(op, ((pfltDrawCnt * fltGrStep)) + DEF_POSX_START, 0, ((pfltDrawCnt * fltGrStep)) + DEF_POSX_START, DEF_POSY_END)
+            e.Graphics.DrawLine(op, ((pfltDrawCnt * fltGrStep)) + DEF_POSX_START, DEF_POSY_START, ((pfltDrawCnt * fltGrStep)) + DEF_POSX_START, DEF_POSY_END)
         Else
-            e.Graphics.DrawLine(op, ((pfltDrawCnt * 5)) + DEF_POSX_START, 0, ((pfltDrawCnt * 5)) + DEF_POSX_START, DEF_POSY_END)
+            e.Graphics.DrawLine(op, ((pfltDrawCnt * 5)) + DEF_POSX_START, DEF_POSY_START, ((pfltDrawCnt * 5)) + DEF_POSX_START, DEF_POSY_END)
         End If
 
         op.Dispose()
@@ -693,7 +693,7 @@ Partial Public Class Frm_Main
                     e.Graphics.DrawString("▲", myFont, System.Drawing.Brushes.Orange, pfltPosX - 5, 115)
             End Select
             op.DashStyle = Drawing2D.DashStyle.Dot
-            e.Graphics.DrawLine(op, pfltPosX, 0, pfltPosX, DEF_POSY_END)
+            e.Graphics.DrawLine(op, pfltPosX, DEF_POSY_START, pfltPosX, DEF_POSY_END)
         End If
 
         myFont.Dispose()

@@ -232,9 +232,9 @@ Partial Public Class Frm_Main
             ' slot, which matches the mapping used when scrolling.
             For intCount = UBound(Sys.structFileNo) To 0 Step -1
 
-                ' The folder is the floored quotient of intStartNo by POSITIONBIAS, and the file
+                ' The folder is the floored quotient of intStartNo by 100, and the file
                 ' name is intStartNo Mod 100, its last two decimal digits.
-                strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / POSITIONBIAS) & "\" & Int(Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
+                strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / 100) & "\" & Int(Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
                 ' strAllTitle is filled for every recording, not just the first page, because the
                 ' scroll and click handlers read it for any index.
                 Sys.strAllTitle(intCount) = PuFncGetJpg(strFile)
@@ -509,10 +509,10 @@ Partial Public Class Frm_Main
                     '　保存時は、bioscop_2.pとするが返される値は　bioscop_02.pとなっている
                     '▼カラデータをイメージ化して表示　1ページに最大6個
                     If intIdx = 0 Then
-                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / POSITIONBIAS) & "\" & Int(Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
+                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / 100) & "\" & Int(Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
                         Sys.strAllTitle(intCount) = PuFncGetJpg(strFile)
                     Else
-                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intEvtNo / POSITIONBIAS) & "\" & Int(Sys.structFileNo(intCount).intEvtNo Mod 100) & ".dat"
+                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intEvtNo / 100) & "\" & Int(Sys.structFileNo(intCount).intEvtNo Mod 100) & ".dat"
                         Sys.strAllTitle(intCount) = PuFncGetJpg_Trg(strFile, intCount)
                     End If
 

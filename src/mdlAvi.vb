@@ -537,10 +537,10 @@ Module mdlAvi
 
         intCount = II4Int(bytData, DEF_HOF_JPGSTA)
         Buffer.BlockCopy(bytData, intCount + DEF_LEN_HEADER + 4, bytJpg, 0, UBound(bytJpg))
-        If bytData(DEF_EOF_JPGTR) = &H2 Then
+        If bytData(DEF_HOF_JPGTIM - 2) = &H2 Then
             strDateTime = CStr(BitConverter.ToInt16(bytData, DEF_HOF_JPGTIM))
             For intCount = 0 To 4
-                strDateTime = strDateTime & Dec2(bytData(DEF_EOF_JPGED + intCount))
+                strDateTime = strDateTime & Dec2(bytData(DEF_HOF_JPGTIM + 2 + intCount))
             Next
         Else
             strDateTime = "00000000000000"
@@ -719,7 +719,7 @@ Module mdlAvi
         Dim strPath02 As String
         Dim i As Integer
 
-        intAvi_Next_Offset = 512
+        intAvi_Next_Offset = DEF_AVI_HEAD_SIZE
         intIdx_Next_Offset = 0
 
         strPath00 = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Int(Sys.MkAvi.intNextNo Mod 100)) & ".dat"
@@ -735,8 +735,8 @@ Module mdlAvi
             End Try
 
             If PrFncSetHeader(bytData, bytAvi) = -1 Then
-                If BitConverter.ToInt32(bytData, 72) = 0 Then
-                    If BitConverter.ToInt16(bytData, &H12) = 0 Then
+                If BitConverter.ToInt32(bytData, DEF_HOF_ALLFRC) = 0 Then
+                    If BitConverter.ToInt16(bytData, DEF_HOF_NEXTNO) = 0 Then
                         Sys.MkAvi.intEndNo = Sys.MkAvi.intNextNo
                     End If
                 End If
@@ -777,7 +777,7 @@ Module mdlAvi
         End If
 
         Call ML2IArr(intAvi_Next_Offset - DEF_LEN_AVIHEAD, bytAvi, DEF_AVH_MOVSIZ)
-        Call ML2IArr(intAvi_Next_Offset + intIdx_Next_Offset - 8, bytAvi, 4)
+        Call ML2IArr(intAvi_Next_Offset + intIdx_Next_Offset - 8, bytAvi, DEF_AVH_AVISIZ)
 
         strPath00 = Sys.MkAvi.strSavePath & Sys.strAllTitle(pintCnt) & "_" & CStr(Sys.MkAvi.intSaveNo)
         IO.File.WriteAllBytes(strPath00 & ".avi", bytAvi)
@@ -813,34 +813,34 @@ Module mdlAvi
             bytAviHead = My.Resources.AviHeader
 
             Buffer.BlockCopy(bytAviHead, 0, pAvi, 0, DEF_LEN_HEADER)
-            Buffer.BlockCopy(pArr, &H3C, pAvi, 4, 4)
-            Buffer.BlockCopy(pArr, &H40, pAvi, 32, 4)
-            Buffer.BlockCopy(pArr, &H40, pAvi, 128, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_AVISIZ, pAvi, DEF_AVH_AVISIZ, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_1FPUS1, pAvi, DEF_AVH_1FPUS1, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_1FPUS1, pAvi, DEF_AVH_1FPUS2, 4)
 
-            Buffer.BlockCopy(pArr, &H44, pAvi, 36, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_1SBMAX, pAvi, DEF_AVH_1SBMAX, 4)
 
-            Buffer.BlockCopy(pArr, &H48, pAvi, 48, 4)
-            Buffer.BlockCopy(pArr, &H48, pAvi, 140, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_ALLFRC, pAvi, DEF_AVH_ALLFRC, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_ALLFRC, pAvi, DEF_AVH_ALLFRC2, 4)
 
-            Buffer.BlockCopy(pArr, &H4C, pAvi, 56, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_STREAM, pAvi, DEF_AVH_STREAM, 4)
 
-            Buffer.BlockCopy(pArr, &H50, pAvi, 60, 4)
-            Buffer.BlockCopy(pArr, &H50, pAvi, 144, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_BUFSIZ, pAvi, DEF_AVH_BUFSZ1, 4)
+            Buffer.BlockCopy(pArr, DEF_HOF_BUFSIZ, pAvi, DEF_AVH_BUFSZ2, 4)
 
             Buffer.BlockCopy(pArr, DEF_HOF_MOVSIZ, pAvi, DEF_AVH_MOVSIZ, 4)
 
             If pArr(170) = 0 Then
-                pAvi(DEF_HOF_PREVNO) = &HC0
-                pAvi(DEF_HOF_PREVNO + 1) = &H0
+                pAvi(DEF_AVH_HDRLSZ) = &HC0
+                pAvi(DEF_AVH_HDRLSZ + 1) = &H0
 
-                For i As Integer = DEF_HOF_SHOCNT To &H13F
+                For i As Integer = &HD4 To &H13F
                     pAvi(i) = 0
                 Next
 
                 bytJunk = System.Text.Encoding.GetEncoding("Shift_JIS").GetBytes("JUNK")
-                Buffer.BlockCopy(bytJunk, 0, pAvi, DEF_HOF_SHOCNT, 4)
+                Buffer.BlockCopy(bytJunk, 0, pAvi, &HD4, 4)
 
-                pAvi(&HD8) = DEF_AOF_CPPMT
+                pAvi(&HD8) = &H18
                 pAvi(&HD9) = 1
             End If
 
@@ -848,7 +848,7 @@ Module mdlAvi
             Sys.MkAvi.intFramerate = CInt(1000000 / BitConverter.ToInt32(pArr, DEF_HOF_1FPUS1))
 
             ' 記録モード 通常 or 高画質 
-            Sys.MkAvi.intRecMode = CInt(pArr(&HAB) + (pArr(170) * &H4))
+            Sys.MkAvi.intRecMode = CInt(pArr(DEF_HOF_RECMOD) + (pArr(170) * &H4))
 
             Sys.MkAvi.dblFramerate = 1000000 / BitConverter.ToInt32(pArr, DEF_HOF_1FPUS1)
 
@@ -858,26 +858,26 @@ Module mdlAvi
             HdGraph.intGMax_Z = pArr(DEF_HOF_GMAX_Z)
 
         Else
-            If BitConverter.ToInt32(pArr, &H48) = 0 Then
+            If BitConverter.ToInt32(pArr, DEF_HOF_ALLFRC) = 0 Then
                 Return PrFncSetHeader
             End If
 
-            intTmp1 = BitConverter.ToInt32(pArr, &H48)
+            intTmp1 = BitConverter.ToInt32(pArr, DEF_HOF_ALLFRC)
             intTmp2 = BitConverter.ToInt32(pAvi, DEF_AVH_ALLFRC)
             Call ML2IArr((intTmp1 + intTmp2), pAvi, DEF_AVH_ALLFRC)
             Call ML2IArr((intTmp1 + intTmp2), pAvi, DEF_AVH_ALLFRC2)
 
-            intTmp1 = BitConverter.ToInt32(pArr, &H44)
-            intTmp2 = BitConverter.ToInt32(pAvi, &H24)
+            intTmp1 = BitConverter.ToInt32(pArr, DEF_HOF_1SBMAX)
+            intTmp2 = BitConverter.ToInt32(pAvi, DEF_AVH_1SBMAX)
             If intTmp1 > intTmp2 Then
-                Call ML2IArr(intTmp1, pAvi, &H24)
+                Call ML2IArr(intTmp1, pAvi, DEF_AVH_1SBMAX)
             End If
 
-            intTmp1 = BitConverter.ToInt32(pArr, &H50)
-            intTmp2 = BitConverter.ToInt32(pAvi, &H3C)
+            intTmp1 = BitConverter.ToInt32(pArr, DEF_HOF_BUFSIZ)
+            intTmp2 = BitConverter.ToInt32(pAvi, DEF_AVH_BUFSZ1)
             If intTmp1 > intTmp2 Then
-                Call ML2IArr(intTmp1, pAvi, &H3C)
-                Call ML2IArr(intTmp1, pAvi, &H90)
+                Call ML2IArr(intTmp1, pAvi, DEF_AVH_BUFSZ1)
+                Call ML2IArr(intTmp1, pAvi, DEF_AVH_BUFSZ2)
             End If
 
             'グラフ上限セット
@@ -892,7 +892,7 @@ Module mdlAvi
             End If
 
         End If
-        PrFncSetHeader = CInt(BitConverter.ToInt16(pArr, DEF_HOF_PREVNO + 2))
+        PrFncSetHeader = CInt(BitConverter.ToInt16(pArr, DEF_HOF_NEXTNO))
     End Function
 
     Private Sub PrSubSetMovidx(ByVal pArr() As Byte, ByRef pAvi() As Byte, ByRef pIdx() As Byte)
@@ -1098,7 +1098,7 @@ Module mdlAvi
             Next
             If strChunkId = "00dc" Then
                 intTmp = CInt(BitConverter.ToInt32(pArr, (intMoviLp + 8)))
-                intTmp += (DEF_LEN_HEADER + 4) + DEF_AOF_CPPMT
+                intTmp += (DEF_LEN_HEADER + 4) + 24
                 fs.Write(pArr, intTmp, 88)
                 fs.Write(pArr, intTmp + &H124, 4)
                 fs.Write(pArr, intTmp + &H140, 4)
@@ -1251,13 +1251,13 @@ Module mdlAvi
                 If lngJtim = 0 Then
                     intStart1 = CInt(100 * Fix(Sys.MkAvi.dblFramerate * intSpace))
                 Else
-                    If intSpace <= DEF_AOF_CPOLD Then
-                        intStart1 = CInt(100 * Math.Ceiling(Sys.MkAvi.dblFramerate * (dblJSec - (DEF_AOF_CPOLD - intSpace))))
+                    If intSpace <= 20 Then
+                        intStart1 = CInt(100 * Math.Ceiling(Sys.MkAvi.dblFramerate * (dblJSec - (20 - intSpace))))
                         If intStart1 <= 0 Then
                             intStart1 = 0
                         End If
                     Else
-                        intStart1 = CInt(100 * Math.Ceiling(Sys.MkAvi.dblFramerate * (dblJSec + (intSpace - DEF_AOF_CPOLD))))
+                        intStart1 = CInt(100 * Math.Ceiling(Sys.MkAvi.dblFramerate * (dblJSec + (intSpace - 20))))
                     End If
                 End If
 
@@ -1276,7 +1276,7 @@ Module mdlAvi
                 Debug.Print("intStart2 = " & CStr(intStart2))
                 Call PrSubSetJpgComm_Data(intDCount, bytWork, intStart2)
                 intDCount = intDCount + 1
-                Threading.Thread.Sleep(DEF_SOF_DTMAX)
+                Threading.Thread.Sleep(10)
 
 
             Loop
@@ -1472,7 +1472,7 @@ Module mdlAvi
         Next
         bytData = Nothing
         Call ML2IArr(intAvi_Next_Offset - DEF_LEN_AVIHEAD, bytAvi, DEF_AVH_MOVSIZ)
-        Call ML2IArr(intAvi_Next_Offset + intIdx_Next_Offset - 8, bytAvi, 4)
+        Call ML2IArr(intAvi_Next_Offset + intIdx_Next_Offset - 8, bytAvi, DEF_AVH_AVISIZ)
 
         strPath = pstrSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & pstrSaveFName
 
@@ -1517,17 +1517,17 @@ Module mdlAvi
         Call ML2IArr((intTmp1 + intTmp2), pAvi, DEF_AVH_ALLFRC)
         Call ML2IArr((intTmp1 + intTmp2), pAvi, DEF_AVH_ALLFRC2)
 
-        intTmp1 = BitConverter.ToInt32(pArr, &H24)
-        intTmp2 = BitConverter.ToInt32(pAvi, &H24)
+        intTmp1 = BitConverter.ToInt32(pArr, DEF_AVH_1SBMAX)
+        intTmp2 = BitConverter.ToInt32(pAvi, DEF_AVH_1SBMAX)
         If intTmp1 > intTmp2 Then
-            Call ML2IArr(intTmp1, pAvi, &H24)
+            Call ML2IArr(intTmp1, pAvi, DEF_AVH_1SBMAX)
         End If
 
-        intTmp1 = BitConverter.ToInt32(pArr, &H3C)
-        intTmp2 = BitConverter.ToInt32(pAvi, &H3C)
+        intTmp1 = BitConverter.ToInt32(pArr, DEF_AVH_BUFSZ1)
+        intTmp2 = BitConverter.ToInt32(pAvi, DEF_AVH_BUFSZ1)
         If intTmp1 > intTmp2 Then
-            Call ML2IArr(intTmp1, pAvi, &H3C)
-            Call ML2IArr(intTmp1, pAvi, &H90)
+            Call ML2IArr(intTmp1, pAvi, DEF_AVH_BUFSZ1)
+            Call ML2IArr(intTmp1, pAvi, DEF_AVH_BUFSZ2)
         End If
 
         PrFncSetHeader_Export = 1
