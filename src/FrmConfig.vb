@@ -159,11 +159,9 @@ Friend Class FrmConfig
                                 MessageBox.Show("書込みができません。",
                                                 "書込みNG", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                                 intDspAbort = 0
-                                If SetUp_PW_Set.blnPwInOK Then SetUp_PW_Set.blnPwInOK = False
                             End If
                         End If
                         SetUp_PW_Set.blnPwInOK = False 'パスワード設定終了
-                        bytSetUp_Now = Nothing
                         bytSetUp_Now = Nothing
                     Else
                         bytSetUp_Now = PrFncReadSetupData(1)
@@ -205,7 +203,6 @@ Friend Class FrmConfig
 
                         End If
 
-                        bytSetUp_Now = Nothing
                         bytSetUp_Now = Nothing
                     End If
 
@@ -258,7 +255,7 @@ Friend Class FrmConfig
         ReDim Me.bytSetUp_Update(Me.bytSetUp.Length - 1)
         Buffer.BlockCopy(Me.bytSetUp, 0, Me.bytSetUp_Update, 0, Me.bytSetUp.Length)
 
-        Me.intDrvSize = CLng(PuFncGetDrvFree(Sys.strRootDir, 1)) / (1024 * 1024)
+        Me.intDrvSize = PuFncGetDrvFree(Sys.strRootDir, 1) / (1024 * 1024)
 
         Call PrSubDspCtrlClear()
 
@@ -792,7 +789,7 @@ Friend Class FrmConfig
                 Else
                     With Me.cmbSet02
                         .SelectedIndex = Me.bytSetUp_Update(DEF_UOF_CARPUL) - 1
-                        Me.lblSet06.Text = "ｵｰﾄ：" & StrConv(Trim(Me.cmbSet02.Text).ToString, VbStrConv.Narrow)
+                        Me.lblSet06.Text = "ｵｰﾄ：" & StrConv(Trim(Me.cmbSet02.Text), VbStrConv.Narrow)
                     End With
                 End If
             Else

@@ -483,7 +483,6 @@ Partial Public Class Frm_Main
         Btn_FSlw.ImageKey = "FwSlow.png"
 
         Erase JpgComm
-        Erase JpgComm
         fltDrawCnt = 0
         ' Leaves JpgComm as a one-element array rather than Nothing.
         ReDim JpgComm(0)

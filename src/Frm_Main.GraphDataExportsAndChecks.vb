@@ -10,7 +10,6 @@ Partial Public Class Frm_Main
         Dim myFont As New Font("MS UI Gothic", 9)  'フォント
         Dim intNo, intGMax As Integer, myPen As New Pen(Color.SpringGreen, 1.5)
         Dim fltScale As Single, fltWork2 As Single
-        Dim blnFlg As Boolean
 
         ' The scale follows the largest of the X, Y and Z maxima, and the C channel never affects
         ' it. A maximum of 120 selects the 1.50 label and a scale of 0.67, so a sample of 120 is
@@ -234,12 +233,9 @@ Partial Public Class Frm_Main
         File.WriteAllBytes(mdlFileCtrl.PuFncAppPath() + "ApTemp\" + pFileName + ".png", bytInit)
         bytInit = Nothing
 
-        bytInit = Nothing
-
         Dim strHtml As String = "<HTML><BODY onSelectStart=""return false"" bgcolor=""#000000"" >" +
                                 "<IMG SRC=""" + pFileName + ".png"" WIDTH=""220"" HEIGHT=""210"" hspace=""10"" vspace=""10""></BODY ></HTML>"
         File.WriteAllText(mdlFileCtrl.PuFncAppPath() + "ApTemp\" + pFileName + ".html", strHtml)
-        strHtml = Nothing
         strHtml = Nothing
 
     End Sub
@@ -331,7 +327,7 @@ Partial Public Class Frm_Main
         ' Bitmap starts at the last row and uses a negative stride. For a width of 640, the stride
         ' is -2560 and the scan starts at ptrImg + iLen - 2560. This only holds for 32bpp frames
         ' whose pixel data ends the buffer.
-        bmpFrame = New Bitmap(iWidth, iHeight, -1 * (iWidth * 4), Imaging.PixelFormat.Format32bppRgb, CType(CLng(ptrImg) + (iLen - 1 * (iWidth * 4)), IntPtr))
+        bmpFrame = New Bitmap(iWidth, iHeight, -(iWidth * 4), Imaging.PixelFormat.Format32bppRgb, CType(CLng(ptrImg) + (iLen - iWidth * 4), IntPtr))
         ' nBmp copies the pixels, so the saved JPEG no longer depends on the unmanaged buffer
         ' behind bmpFrame.
         Dim nBmp As New Bitmap(bmpFrame, iWidth, iHeight)
@@ -365,20 +361,16 @@ Partial Public Class Frm_Main
         ReDim bytProc(intEnd - intStart)
         Buffer.BlockCopy(bytSysFile, intStart, bytProc, 0, intEnd - intStart)
         bytSysFile = Nothing
-        bytSysFile = Nothing
 
         If PrFncAddSum(bytProc, 0, 56316) <> BitConverter.ToUInt32(bytProc, 56316) Then
-            bytProc = Nothing
             bytProc = Nothing
             bytSysFile = File.ReadAllBytes(Sys.strRootDir & "backup.sys")
             ReDim bytProc(intEnd - intStart)
             Buffer.BlockCopy(bytSysFile, intStart, bytProc, 0, intEnd - intStart)
             bytSysFile = Nothing
-            bytSysFile = Nothing
 
             If PrFncAddSum(bytProc, 0, 56316) <> BitConverter.ToUInt32(bytProc, 56316) Then
                 MessageBox.Show("運行データの異常を検出しました。" & vbCrLf & "本体にSDカードを挿入し、起動すると自動的に修復を行います。", "運行データ異常検出", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                bytProc = Nothing
                 bytProc = Nothing
                 Return FuncReturn
             End If
@@ -387,7 +379,6 @@ Partial Public Class Frm_Main
 
         Call PrSubWrTravelData(bytProc, pcsvPath)
         FuncReturn = True
-        bytProc = Nothing
         bytProc = Nothing
 
         Return FuncReturn
@@ -571,7 +562,7 @@ Partial Public Class Frm_Main
     Private Function PrFncIniChkSystem(ByVal pID As Integer, ByRef pKey As UInteger) As Boolean
 
         Dim bytSys() As Byte, intDatCount, intFNo As Integer
-        Dim lngSysStamp, uInt1, lngBkupStamp As Long
+        Dim lngSysStamp, lngBkupStamp As Long
 
         Dim FncReturn As Boolean = False
         intAllDataZero = 0
@@ -642,7 +633,6 @@ Partial Public Class Frm_Main
 
         FncReturn = True
         bytSys = Nothing
-        bytSys = Nothing
 
         Return FncReturn
 
@@ -711,7 +701,6 @@ Partial Public Class Frm_Main
 
         FuncReturn = uData
         bytSys = Nothing
-        bytSys = Nothing
 
         Return FuncReturn
 
@@ -726,17 +715,16 @@ Partial Public Class Frm_Main
 
         Dim bytAVIHda() As Byte, strPath As String, uintWork As UInteger
         Dim fStrm As FileStream
-        Dim ex As Exception
 
         Dim FncReturn As Boolean = False
-        strPath = Sys.strRootDir + CStr(Int(pFNo / 100)) + "\" + CStr(Int(pFNo Mod 100)) + ".dat"
+        strPath = Sys.strRootDir + CStr(Int(pFNo / 100)) + "\" + CStr(pFNo Mod 100) + ".dat"
         ' Any open or read failure, such as a missing file, yields False.
         Try
             fStrm = New FileStream(strPath, FileMode.Open, FileAccess.Read)
             ReDim bytAVIHda(512)
             fStrm.Read(bytAVIHda, 0, bytAVIHda.Length)
             fStrm.Close()
-        Catch ex
+        Catch ex As Exception
             Exit Function
         End Try
 
@@ -764,7 +752,6 @@ Partial Public Class Frm_Main
         End If
 
         FncReturn = True
-        bytAVIHda = Nothing
         bytAVIHda = Nothing
 
         Return FncReturn

@@ -87,7 +87,6 @@ Partial Public Class Frm_Main
             End If
             ' Example: 3725.6 s gives Pos 3725, shown as 1:02:05.
             Dim Pos As Integer = Fix(dblPosition)
-            Dim P_HH As Integer = Pos \ 3600
             Dim P_MM As Integer = Pos \ 60 Mod 60
             Dim P_SS As Integer = Pos Mod 60
             If mintGraphState > 0 Then

@@ -38,19 +38,11 @@ Partial Public Class Frm_Main
         mEventCancel = False
     End Sub
     Private Sub CreateGraphFromFile(ByVal Filename As String, ByVal pGrp As FilterGraphManager)
-        Dim tmp As FilterGraphManager
         Dim flg As Boolean
 
         Try
-            tmp = pGrp
-            tmp.OpenFile(Filename)
-            tmp.SetParentWindow(Pnl_View, True)
-
-            With Pnl_View
-                flg = (Me.WindowState = FormWindowState.Maximized)
-                If flg Then
-                End If
-            End With
+            pGrp.OpenFile(Filename)
+            pGrp.SetParentWindow(Pnl_View, True)
 
             ' If an exception is thrown while this flag is True, DestroyGraph in the handler sets
             ' it back to False.
@@ -598,8 +590,6 @@ Partial Public Class Frm_Main
             If Pnl_Menu.Left = Pnl_Menu.Width * -1 Then
                 PrSubWrGrpData(2, e)
             End If
-        Else
-
         End If
         e.Dispose()
     End Sub

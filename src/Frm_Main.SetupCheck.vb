@@ -132,7 +132,6 @@ Partial Public Class Frm_Main
             PrFncIniChkSetupData = True
 
             bytData = Nothing
-            bytData = Nothing
         End If
 
 ErrExitFunc:

@@ -54,7 +54,7 @@ Partial Public Class Frm_Main
                     .ForeColor = System.Drawing.Color.Black
                 End With
 
-                intforcedTerm = 1S
+                intforcedTerm = 1
                 Me.Close()
                 Exit Sub
             End If
@@ -64,8 +64,8 @@ Partial Public Class Frm_Main
 
         ' Both values are divided by 1048576 to give whole megabytes for the message, so
         ' 3221225472 becomes 3072. Startup stops when the first value is at least the second.
-        intSdSize = CInt(CLng(PuFncGetDrvFree(Sys.strRootDir, 1S)) / (1024 * 1024))
-        intDrvFree = CInt(CLng(PuFncGetDrvFree(System.Windows.Forms.Application.StartupPath, 2S)) / (1024 * 1024))
+        intSdSize = CInt(PuFncGetDrvFree(Sys.strRootDir, 1) / (1024 * 1024))
+        intDrvFree = CInt(PuFncGetDrvFree(System.Windows.Forms.Application.StartupPath, 2) / (1024 * 1024))
 
         If intSdSize >= intDrvFree Then
             MessageBox.Show("データを展開する為の空き容量が十分ではありません。" & vbCrLf & _
@@ -80,7 +80,7 @@ Partial Public Class Frm_Main
                 .ForeColor = System.Drawing.Color.Black
             End With
 
-            intforcedTerm = 1S
+            intforcedTerm = 1
             Me.Close()
             Exit Sub
         End If
@@ -99,9 +99,9 @@ Partial Public Class Frm_Main
         '           -3:パスワード入力中止
         intALLDataOK = 0
 
-        If PrFncIniChkSystem(0S, uintKey) = True Then '取得したかどうか
+        If PrFncIniChkSystem(0, uintKey) = True Then '取得したかどうか
 
-            If PrFncIniChkSetupData(0S, uintKey) = True Then '全データを取得してきたかどうか
+            If PrFncIniChkSetupData(0, uintKey) = True Then '全データを取得してきたかどうか
 
                 PicWait.Visible = False
 
@@ -170,7 +170,7 @@ Partial Public Class Frm_Main
                 .ForeColor = System.Drawing.Color.Black
             End With
 
-            intforcedTerm = 1S
+            intforcedTerm = 1
             Me.Close()
             Exit Sub
         End If
@@ -234,7 +234,7 @@ Partial Public Class Frm_Main
 
                 ' The folder is the floored quotient of intStartNo by 100, and the file
                 ' name is intStartNo Mod 100, its last two decimal digits.
-                strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / 100) & "\" & Int(Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
+                strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / 100) & "\" & (Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
                 ' strAllTitle is filled for every recording, not just the first page, because the
                 ' scroll and click handlers read it for any index.
                 Sys.strAllTitle(intCount) = PuFncGetJpg(strFile)
@@ -509,10 +509,10 @@ Partial Public Class Frm_Main
                     '　保存時は、bioscop_2.pとするが返される値は　bioscop_02.pとなっている
                     '▼カラデータをイメージ化して表示　1ページに最大6個
                     If intIdx = 0 Then
-                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / 100) & "\" & Int(Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
+                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intStartNo / 100) & "\" & (Sys.structFileNo(intCount).intStartNo Mod 100) & ".dat"
                         Sys.strAllTitle(intCount) = PuFncGetJpg(strFile)
                     Else
-                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intEvtNo / 100) & "\" & Int(Sys.structFileNo(intCount).intEvtNo Mod 100) & ".dat"
+                        strFile = Sys.strRootDir & Int(Sys.structFileNo(intCount).intEvtNo / 100) & "\" & (Sys.structFileNo(intCount).intEvtNo Mod 100) & ".dat"
                         Sys.strAllTitle(intCount) = PuFncGetJpg_Trg(strFile, intCount)
                     End If
 

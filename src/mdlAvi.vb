@@ -304,7 +304,6 @@ Module mdlAvi
 
         PrFncReadSysData = bytWork
         bytData = Nothing
-        bytData = Nothing
     End Function
 
     Private Sub PrSubSetSysData_All(ByVal pbytData() As Byte)
@@ -316,9 +315,9 @@ Module mdlAvi
         Dim i As Integer          '' chapter loop xx
         Dim j As Integer          '' chapter No
 
-        Sys.intMaxFileNo = CInt(BitConverter.ToInt32(pbytData, 4))
-        Sys.intFirstChapter = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_CPOLD))
-        Sys.intCountChapter = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_CPCNT))
+        Sys.intMaxFileNo = BitConverter.ToInt32(pbytData, 4)
+        Sys.intFirstChapter = BitConverter.ToInt16(pbytData, DEF_AOF_CPOLD)
+        Sys.intCountChapter = BitConverter.ToInt16(pbytData, DEF_AOF_CPCNT)
 
         ReDim Sys.structFileNo(Sys.intCountChapter - 1)
         ReDim Sys.structEncTime(Sys.intCountChapter - 1)
@@ -337,12 +336,12 @@ Module mdlAvi
             If PrFncChkPlyPmit(pbytData, j) = 0 Then
 
                 '        [j] : チャプター番号
-                intStart = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_FNOST + j * 4))
-                intEnd = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_FNOED + j * 4))
+                intStart = BitConverter.ToInt16(pbytData, DEF_AOF_FNOST + j * 4)
+                intEnd = BitConverter.ToInt16(pbytData, DEF_AOF_FNOED + j * 4)
                 intAll = 0
 
                 If intStart > intEnd Then
-                    intAll = CInt(BitConverter.ToInt32(pbytData, 4))
+                    intAll = BitConverter.ToInt32(pbytData, 4)
                 Else
                     If intStart = intEnd Then
                         strDirectory = Sys.strRootDir
@@ -350,7 +349,7 @@ Module mdlAvi
                         aryPath(0) = strDirectory
                         aryPath(1) = CStr(Int(intStart / 100))
                         aryPath(2) = "\"
-                        aryPath(3) = CStr(Int(intStart Mod 100))
+                        aryPath(3) = CStr(intStart Mod 100)
                         aryPath(4) = ".dat"
                         strDirectory = String.Concat(aryPath)
 
@@ -368,7 +367,7 @@ Module mdlAvi
                     If PrFncChkAllUse(pbytData, intWork) = 1 Then
 
                         Sys.structFileNo(intAdr).intStartNo = intWork
-                        Sys.structFileNo(intAdr).intEndNo = CInt(BitConverter.ToInt16(pbytData, DEF_AOF_FNOED + j * 4))
+                        Sys.structFileNo(intAdr).intEndNo = BitConverter.ToInt16(pbytData, DEF_AOF_FNOED + j * 4)
                         Sys.structFileNo(intAdr).intEvtNo = 0
                         Sys.structEncTime(intAdr).lngStartEnc = -1     '' 秒単位時間（ブランクあり）
                         Sys.structEncTime(intAdr).lngEndEnc = -1       '' cc単位時間（ブランクあり）
@@ -439,7 +438,6 @@ Module mdlAvi
     Private Sub PrSubSetSysData_Trg(ByVal pbytData() As Byte, ByVal pintID As Integer)
         Dim intStart As Integer
         Dim intMaxNo As Integer
-        Dim intLopNo As Integer
         Dim intStD As Integer
         Dim i As Integer
         Dim j As Integer
@@ -455,8 +453,8 @@ Module mdlAvi
         End If
 
         Sys.intMaxFileNo = 0
-        Sys.intFirstChapter = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPOLD))
-        Sys.intCountChapter = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPCNT))
+        Sys.intFirstChapter = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPOLD)
+        Sys.intCountChapter = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_CPCNT)
 
         ReDim Sys.structFileNo(Sys.intCountChapter - 1)
         ReDim Sys.structOfsAdr(Sys.intCountChapter - 1)
@@ -478,24 +476,24 @@ Module mdlAvi
 
         For i = 0 To Sys.intCountChapter - 1
             j = i
-            Sys.structFileNo(j).intStartNo = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOST + intStart * DEF_EOF_JPGTR))
-            Sys.structFileNo(j).intEvtNo = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOTR + intStart * DEF_EOF_JPGTR))
-            Sys.structFileNo(j).intEndNo = CInt(BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOED + intStart * DEF_EOF_JPGTR))
+            Sys.structFileNo(j).intStartNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOST + intStart * DEF_EOF_JPGTR)
+            Sys.structFileNo(j).intEvtNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOTR + intStart * DEF_EOF_JPGTR)
+            Sys.structFileNo(j).intEndNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOED + intStart * DEF_EOF_JPGTR)
 
             k = i
-            Sys.structOfsAdr(k).intStartNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFST + intStart * DEF_EOF_JPGTR))
-            Sys.structOfsAdr(k).intEvtNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFTR + intStart * DEF_EOF_JPGTR))
-            Sys.structOfsAdr(k).intEndNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFED + intStart * DEF_EOF_JPGTR))
+            Sys.structOfsAdr(k).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFST + intStart * DEF_EOF_JPGTR)
+            Sys.structOfsAdr(k).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFTR + intStart * DEF_EOF_JPGTR)
+            Sys.structOfsAdr(k).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFED + intStart * DEF_EOF_JPGTR)
 
             l = i
-            Sys.structIdxAdr(l).intStartNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFST + intStart * DEF_EOF_JPGTR))
-            Sys.structIdxAdr(l).intEvtNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFTR + intStart * DEF_EOF_JPGTR))
-            Sys.structIdxAdr(l).intEndNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFED + intStart * DEF_EOF_JPGTR))
+            Sys.structIdxAdr(l).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFST + intStart * DEF_EOF_JPGTR)
+            Sys.structIdxAdr(l).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFTR + intStart * DEF_EOF_JPGTR)
+            Sys.structIdxAdr(l).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFED + intStart * DEF_EOF_JPGTR)
 
             m = i
-            Sys.structJpgSiz(m).intStartNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGST + intStart * DEF_EOF_JPGTR))
-            Sys.structJpgSiz(m).intEvtNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGTR + intStart * DEF_EOF_JPGTR))
-            Sys.structJpgSiz(m).intEndNo = CInt(BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGED + intStart * DEF_EOF_JPGTR))
+            Sys.structJpgSiz(m).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGST + intStart * DEF_EOF_JPGTR)
+            Sys.structJpgSiz(m).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGTR + intStart * DEF_EOF_JPGTR)
+            Sys.structJpgSiz(m).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGED + intStart * DEF_EOF_JPGTR)
 
             n = i
             Sys.structEncTime(n).lngStartEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPEST + intStart * DEF_EOF_JPGTR) '' 秒単位時間（ブランクあり）
@@ -559,8 +557,6 @@ Module mdlAvi
         strDateTime = Nothing
         bytData = Nothing
         bytJpg = Nothing
-        bytData = Nothing
-        bytJpg = Nothing
     End Function
 
     ' **************************************************
@@ -608,8 +604,6 @@ Module mdlAvi
         strDateTime = Nothing
         bytData = Nothing
         bytJpg = Nothing
-        bytData = Nothing
-        bytJpg = Nothing
     End Function
 
     Public Function PuFncGetAllFrame(ByVal pPath As String) As Integer
@@ -626,9 +620,8 @@ Module mdlAvi
             End
         End Try
 
-        intAll = CInt(BitConverter.ToInt32(bytData, DEF_HOF_ALLFRC))
+        intAll = BitConverter.ToInt32(bytData, DEF_HOF_ALLFRC)
 
-        bytData = Nothing
         bytData = Nothing
 
         PuFncGetAllFrame = intAll
@@ -675,16 +668,16 @@ Module mdlAvi
 
         Try
             If (Sys.structEncTime(pintcnt).lngStartEnc = -1) And (Sys.structEncTime(pintcnt).lngEndEnc = -1) Then
-                strRdPath = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Int(Sys.MkAvi.intNextNo Mod 100)) & ".dat"
+                strRdPath = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Sys.MkAvi.intNextNo Mod 100) & ".dat"
                 bytData = IO.File.ReadAllBytes(strRdPath)
                 lngStartEnc = BitConverter.ToInt64(bytData, DEF_HOF_JPGSET)
 
                 bytData = Nothing
                 Do While True
-                    strRdPath = Sys.strRootDir & CStr(Int(Sys.MkAvi.intEndNo / 100)) & "\" & CStr(Int(Sys.MkAvi.intEndNo Mod 100)) & ".dat"
+                    strRdPath = Sys.strRootDir & CStr(Int(Sys.MkAvi.intEndNo / 100)) & "\" & CStr(Sys.MkAvi.intEndNo Mod 100) & ".dat"
                     bytData = IO.File.ReadAllBytes(strRdPath)
                     lngEndEnc = BitConverter.ToInt64(bytData, DEF_HOF_JPGEET)
-                    intEndNo = CInt(BitConverter.ToInt16(bytData, DEF_HOF_PREVNO))
+                    intEndNo = BitConverter.ToInt16(bytData, DEF_HOF_PREVNO)
                     bytData = Nothing
                     If lngEndEnc = 0 Then
                         Sys.MkAvi.intEndNo = intEndNo
@@ -722,7 +715,7 @@ Module mdlAvi
         intAvi_Next_Offset = DEF_AVI_HEAD_SIZE
         intIdx_Next_Offset = 0
 
-        strPath00 = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Int(Sys.MkAvi.intNextNo Mod 100)) & ".dat"
+        strPath00 = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Sys.MkAvi.intNextNo Mod 100) & ".dat"
         strPath01 = Sys.MkAvi.strSavePath & Sys.strAllTitle(pintCnt) & ".dat"
         strPath02 = Sys.MkAvi.strSavePath & Sys.strAllTitle(pintCnt)
 
@@ -757,8 +750,8 @@ Module mdlAvi
                 Exit For
             End If
 
-            Sys.MkAvi.intNextNo = CInt(BitConverter.ToInt16(bytData, DEF_HOF_NEXTNO))
-            strPath00 = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Int(Sys.MkAvi.intNextNo Mod 100)) & ".dat"
+            Sys.MkAvi.intNextNo = BitConverter.ToInt16(bytData, DEF_HOF_NEXTNO)
+            strPath00 = Sys.strRootDir & CStr(Int(Sys.MkAvi.intNextNo / 100)) & "\" & CStr(Sys.MkAvi.intNextNo Mod 100) & ".dat"
         Next
 
         Call PrSubMkSubData(strPath01)
@@ -772,7 +765,6 @@ Module mdlAvi
             ReDim bytTmp(((intAvi_Next_Offset + intIdx_Next_Offset) - 1))
             Buffer.BlockCopy(bytAvi, 0, bytTmp, 0, intAvi_Next_Offset + intIdx_Next_Offset)
             bytAvi = bytTmp
-            bytTmp = Nothing
             bytTmp = Nothing
         End If
 
@@ -797,7 +789,6 @@ Module mdlAvi
         bytAvi = Nothing
         bytData = Nothing
         bytIdx1 = Nothing
-        bytAvi = Nothing
     End Sub
 
     Private Function PrFncSetHeader(ByVal pArr() As Byte, ByRef pAvi() As Byte) As Integer
@@ -892,7 +883,7 @@ Module mdlAvi
             End If
 
         End If
-        PrFncSetHeader = CInt(BitConverter.ToInt16(pArr, DEF_HOF_NEXTNO))
+        PrFncSetHeader = BitConverter.ToInt16(pArr, DEF_HOF_NEXTNO)
     End Function
 
     Private Sub PrSubSetMovidx(ByVal pArr() As Byte, ByRef pAvi() As Byte, ByRef pIdx() As Byte)
@@ -905,12 +896,12 @@ Module mdlAvi
 
         If bytIdx1 Is Nothing Then ReDim bytIdx1(((DEF_AVI_IDX1_SIZE) - 1))
 
-        intMoviSiz = CInt(BitConverter.ToInt32(pArr, DEF_HOF_MOVSIZ))
+        intMoviSiz = BitConverter.ToInt32(pArr, DEF_HOF_MOVSIZ)
         intMoviOfs = (intMoviSiz + DEF_LEN_HEADER) - 4
-        intMoviEnd = CInt(BitConverter.ToInt32(pArr, (intMoviOfs + 4)))
+        intMoviEnd = BitConverter.ToInt32(pArr, (intMoviOfs + 4))
         intMoviEds = (intMoviOfs + intMoviEnd) + 8
-        intMoviEdb = CInt(BitConverter.ToInt32(pArr, (intMoviEds - 8))) + DEF_LEN_HEADER - 4
-        intMoviEdj = CInt(BitConverter.ToInt32(pArr, (intMoviEds - 4))) + 8
+        intMoviEdb = BitConverter.ToInt32(pArr, (intMoviEds - 8)) + DEF_LEN_HEADER - 4
+        intMoviEdj = BitConverter.ToInt32(pArr, (intMoviEds - 4)) + 8
         intMoviEdb = intMoviEdb + intMoviEdj
 
 
@@ -947,7 +938,7 @@ Module mdlAvi
 
         If bytIdx1 Is Nothing Then ReDim bytIdx1(((DEF_AVI_IDX1_SIZE) - 1))
 
-        intMoviSiz = CInt(BitConverter.ToInt32(pArr, DEF_HOF_MOVSIZ))
+        intMoviSiz = BitConverter.ToInt32(pArr, DEF_HOF_MOVSIZ)
 
         If Sys.MkAvi.intNextNo = Sys.structFileNo(pNo).intStartNo Then
             intMoviSdp = Sys.structIdxAdr(pNo).intStartNo + 8
@@ -962,7 +953,7 @@ Module mdlAvi
         End If
 
         intMoviOfs = (intMoviSiz + DEF_LEN_HEADER) - 4
-        intMoviEnd = CInt(BitConverter.ToInt32(pArr, (intMoviOfs + 4)))
+        intMoviEnd = BitConverter.ToInt32(pArr, (intMoviOfs + 4))
         intIdxSdp = intMoviOfs + intMoviSdp
 
         If intIdxEdp <> 0 Then
@@ -972,11 +963,11 @@ Module mdlAvi
         End If
 
         If intMoviSdp = 0 Then
-            intMoviEdb = (CInt(BitConverter.ToInt32(pArr, (intMoviEds - 8))) + CInt(BitConverter.ToInt32(pArr, (intMoviEds - 4)))) + 8 - 4
+            intMoviEdb = (BitConverter.ToInt32(pArr, (intMoviEds - 8)) + BitConverter.ToInt32(pArr, (intMoviEds - 4))) + 8 - 4
             intMoviEdj = DEF_LEN_HEADER
 
         Else
-            intMoviEdb = CInt(BitConverter.ToInt32(pArr, (intMoviEds - 8))) + CInt(BitConverter.ToInt32(pArr, (intMoviEds - 4))) - Sys.structOfsAdr(pNo).intStartNo + 8
+            intMoviEdb = BitConverter.ToInt32(pArr, (intMoviEds - 8)) + BitConverter.ToInt32(pArr, (intMoviEds - 4)) - Sys.structOfsAdr(pNo).intStartNo + 8
             intMoviEdj = (Sys.structOfsAdr(pNo).intStartNo + DEF_LEN_HEADER) - 4
         End If
 
@@ -1097,7 +1088,7 @@ Module mdlAvi
                 strChunkId = strChunkId & Chr(pArr(intMoviLp + intlp2))
             Next
             If strChunkId = "00dc" Then
-                intTmp = CInt(BitConverter.ToInt32(pArr, (intMoviLp + 8)))
+                intTmp = BitConverter.ToInt32(pArr, (intMoviLp + 8))
                 intTmp += (DEF_LEN_HEADER + 4) + 24
                 fs.Write(pArr, intTmp, 88)
                 fs.Write(pArr, intTmp + &H124, 4)
@@ -1166,8 +1157,6 @@ Module mdlAvi
         IO.File.WriteAllBytes(strPath, bytWrtDat)
 
         bytWrtDat = Nothing
-        bytWrtDat = Nothing
-        bytFps = Nothing
         bytFps = Nothing
 
     End Sub
@@ -1187,7 +1176,6 @@ Module mdlAvi
         Sys.MkAvi.intOverWrite = bytWork(4)
         Sys.MkAvi.dblFramerate = BitConverter.ToDouble(bytWork, 6)
 
-        bytWork = Nothing
         bytWork = Nothing
     End Sub
 
@@ -1225,7 +1213,6 @@ Module mdlAvi
 
         intDCount = UBound(JpgComm)
         If intDCount >= 1 Then
-            JpgComm = Nothing
             JpgComm = Nothing
             If intDCount > ((intDatTtl * 2) + 4) Then
                 ReDim JpgComm(intDCount)
@@ -1288,7 +1275,6 @@ Module mdlAvi
             End If
 
 
-            bytWork = Nothing
             bytWork = Nothing
 
         Catch ex As Exception
@@ -1501,9 +1487,6 @@ Module mdlAvi
         bytData = Nothing
         bytIdx1 = Nothing
         bytAvi = Nothing
-        bytData = Nothing
-        bytIdx1 = Nothing
-        bytAvi = Nothing
     End Sub
 
     Private Function PrFncSetHeader_Export(ByVal pArr() As Byte, ByRef pAvi() As Byte) As Integer
@@ -1545,13 +1528,13 @@ Module mdlAvi
             ReDim bytIdx1(DEF_AVI_EXIDX1_SIZE - 1)
         End If
 
-        intMoviSiz = CInt(BitConverter.ToInt32(pArr, DEF_AVH_MOVSIZ))
+        intMoviSiz = BitConverter.ToInt32(pArr, DEF_AVH_MOVSIZ)
         intMoviOfs = (intMoviSiz + DEF_LEN_HEADER) - 4
-        intMoviEnd = CInt(BitConverter.ToInt32(pArr, intMoviOfs + 4))
+        intMoviEnd = BitConverter.ToInt32(pArr, intMoviOfs + 4)
         intMoviEds = (intMoviOfs + intMoviEnd) + 8
 
-        intMoviEdb = CInt(BitConverter.ToInt32(pArr, (intMoviEds - 8))) + DEF_LEN_HEADER - 4
-        intMoviEdj = CInt(BitConverter.ToInt32(pArr, (intMoviEds - 4))) + 8
+        intMoviEdb = BitConverter.ToInt32(pArr, (intMoviEds - 8)) + DEF_LEN_HEADER - 4
+        intMoviEdj = BitConverter.ToInt32(pArr, (intMoviEds - 4)) + 8
         intMoviEdb = intMoviEdb + intMoviEdj
 
         intAvi_Next_Offset = intAvi_Next_Offset + (intMoviEdb - DEF_LEN_HEADER)
@@ -1729,7 +1712,6 @@ L0:
             IO.File.AppendAllText(pSrtPath, strWork, enc)
             IO.File.AppendAllText(pKmlPath, strWork2, enc)
         End If
-        bytTmp = Nothing
         bytTmp = Nothing
         strWork = Nothing
         strStartTime = Nothing
