@@ -20,18 +20,10 @@ Partial Public Class Frm_Main
     End Structure
 
     '**********************************************************************
-    '   
-    '*   ‚c‚oå‚i”Fİİİ‚jˆ—Name : PrFncIniChkSetupData
-    '*    
-    '*   ‹@”\–¼Ÿ ‚FComP.INI ‚Ì‡™oˆ—
-    '*    
-    '*   ˆø Ÿ” ‚0Ÿ ‚\ : pKey(In)   Œöí—Ìˆæ‚كŠہ”Ô†
-    '*             ‚1Ÿ ‚\ : 
-    '*             ‚2Ÿ ‚\ : 
-    '*             ‚٣Ÿ ‚\ : 
-    '*   –ß@‚è@’l‚Ÿ ‚V ‚`‚Iİİİ ‚جPASSŒµˆ—
-    '*   
-    '*   ‘ÎŸ ‰‡‚Ÿ ‚F Œ»İٕۈہ
+    '*   Name     : PrFncIniChkSetupData
+    '*   機能名称 : setup.dat の読込・チェック
+    '*   引数     : pKey(In/Out)  記録データのキー
+    '*   戻り値   : True = 正常（パスワード設定を SetUp_PW に読込済）
     '**********************************************************************
     Private Function PrFncIniChkSetupData(pID As Integer, ByRef pKey As UInt32) As Boolean
         Dim uintWork As UInt32
@@ -139,16 +131,11 @@ ExitFunc:
     End Function
 
     '**********************************************************************
-    '   
-    '*   ‹@”\–¼Ÿ ‚F“Á’èŠو‚وƒoƒCƒg‚ج‰ÁŽZ’l‚ًژو“¾‚·‚é
-    '*    
-    '*   ˆø Ÿ” ‚0Ÿ ‚\ : bytData(In)  ƒoƒCƒgƒfپ[ƒ^ƒCƒپپ[ƒW
-    '*             ‚1Ÿ ‚\ : pFrom(In)  ‹N“_
-    '*             ‚2Ÿ ‚\ : pTo(In)    I“_
-    '*             ‚٣Ÿ ‚\ : 
-    '*   –ß@‚è@’l‚Ÿ ‚V : ‰ÁŽZ’l
-    '*   
-    '*   ‘ÎŸ ‰‡‚Ÿ ‚F Œ»İٕۈہ
+    '*   機能名称 : 特定範囲のバイトの加算値を取得する
+    '*   引数     : bytData(In)  バイトデータイメージ
+    '*              pFrom(In)    起点
+    '*              pTo(In)      終点
+    '*   戻り値   : 加算値
     '**********************************************************************
     Private Function PrFncAddSum(bytData() As Byte, pFrom As Integer, pTo As Integer) As UInt32
         Dim i As Integer
