@@ -58,7 +58,6 @@ Partial Public Class Frm_Main
             e.Graphics.DrawLine(myPen, 15, 75, 26, 75)
         End If
         If DspSet.blnG_Y = True Then
-            myPen.Brush = Brushes.Aqua
             myPen.Brush = Brushes.DeepSkyBlue
             e.Graphics.DrawLine(myPen, 15, 85, 26, 85)
         End If
@@ -101,7 +100,6 @@ Partial Public Class Frm_Main
             End If
             If DspSet.blnG_Y = True Then
                 e.Graphics.DrawString("Y: ", myFont, Brushes.White, 2, 80)
-                myPen.Brush = Brushes.Aqua
                 myPen.Brush = Brushes.DeepSkyBlue
                 e.Graphics.DrawLine(myPen, fltWork2, DEF_POSY_END - CInt(JpgComm(intNo).intSenY_G * fltScale), fltWork2 + fltGrStep, DEF_POSY_END - CInt(JpgComm(intNo + 2).intSenY_G * fltScale))
             End If
@@ -418,17 +416,17 @@ Partial Public Class Frm_Main
             If pbytDat(8 + I * 56) = 2 Then
                 ReDim strBuf(10)
                 shtYear = BitConverter.ToInt16(pbytDat, 10 + I * 56)
-                strBuf(0 + 0) = shtYear.ToString("0000")
-                strBuf(0 + 1) = "/"
-                strBuf(0 + 2) = pbytDat(10 + I * 56 + 2).ToString("00")
-                strBuf(0 + 3) = "/"
-                strBuf(0 + 4) = pbytDat(10 + I * 56 + 3).ToString("00")
-                strBuf(0 + 5) = "  "
-                strBuf(0 + 6) = pbytDat(10 + I * 56 + 4).ToString("00")
-                strBuf(0 + 7) = ":"
-                strBuf(0 + 8) = pbytDat(10 + I * 56 + 5).ToString("00")
-                strBuf(0 + 9) = ":"
-                strBuf(0 + 10) = pbytDat(10 + I * 56 + 6).ToString("00")
+                strBuf(0) = shtYear.ToString("0000")
+                strBuf(1) = "/"
+                strBuf(2) = pbytDat(10 + I * 56 + 2).ToString("00")
+                strBuf(3) = "/"
+                strBuf(4) = pbytDat(10 + I * 56 + 3).ToString("00")
+                strBuf(5) = "  "
+                strBuf(6) = pbytDat(10 + I * 56 + 4).ToString("00")
+                strBuf(7) = ":"
+                strBuf(8) = pbytDat(10 + I * 56 + 5).ToString("00")
+                strBuf(9) = ":"
+                strBuf(10) = pbytDat(10 + I * 56 + 6).ToString("00")
                 strOnTime = String.Concat(strBuf)
             Else
                 strOnTime = "時刻情報がありません"
@@ -440,17 +438,17 @@ Partial Public Class Frm_Main
                 If pbytDat(18 + I * 56) = 2 Then
                     ReDim strBuf(10)
                     shtYear = BitConverter.ToInt16(pbytDat, 20 + I * 56)
-                    strBuf(0 + 0) = shtYear.ToString("0000")
-                    strBuf(0 + 1) = "/"
-                    strBuf(0 + 2) = pbytDat(20 + I * 56 + 2).ToString("00")
-                    strBuf(0 + 3) = "/"
-                    strBuf(0 + 4) = pbytDat(20 + I * 56 + 3).ToString("00")
-                    strBuf(0 + 5) = "  "
-                    strBuf(0 + 6) = pbytDat(20 + I * 56 + 4).ToString("00")
-                    strBuf(0 + 7) = ":"
-                    strBuf(0 + 8) = pbytDat(20 + I * 56 + 5).ToString("00")
-                    strBuf(0 + 9) = ":"
-                    strBuf(0 + 10) = pbytDat(20 + I * 56 + 6).ToString("00")
+                    strBuf(0) = shtYear.ToString("0000")
+                    strBuf(1) = "/"
+                    strBuf(2) = pbytDat(20 + I * 56 + 2).ToString("00")
+                    strBuf(3) = "/"
+                    strBuf(4) = pbytDat(20 + I * 56 + 3).ToString("00")
+                    strBuf(5) = "  "
+                    strBuf(6) = pbytDat(20 + I * 56 + 4).ToString("00")
+                    strBuf(7) = ":"
+                    strBuf(8) = pbytDat(20 + I * 56 + 5).ToString("00")
+                    strBuf(9) = ":"
+                    strBuf(10) = pbytDat(20 + I * 56 + 6).ToString("00")
                     strOffTime = String.Concat(strBuf)
                 Else
                     strOffTime = "時刻情報がありません"

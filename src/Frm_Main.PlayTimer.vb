@@ -463,8 +463,4 @@ Partial Public Class Frm_Main
 
     End Sub
 
-#Region " Windows フォーム デザイナで生成されたコード "
-
-#End Region
-
 End Class

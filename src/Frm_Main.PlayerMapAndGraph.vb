@@ -453,7 +453,7 @@ Partial Public Class Frm_Main
         ' The loop ends only through Exit Do. When .Url is Nothing before any page has loaded, the
         ' exception sends the catch to load the fallback page, and then the whole block runs
         ' again.
-        Do Until 1 <> 1
+        Do
             Try
                 With WebBrowser1
                     .ScriptErrorsSuppressed = True
@@ -497,7 +497,7 @@ Partial Public Class Frm_Main
         strContent = My.Resources.gmap_kml
         wkLpCnt = 0
 
-        Do Until 1 <> 1
+        Do
             strfl = Sys.MkAvi.strSavePath & Sys.strAllTitle(Sys.MkAvi.intArrayNo) & "_" & wkLpCnt & ".html2"
 
             ' Parts are joined from _0 upward and stop at the first missing number, so a gap drops

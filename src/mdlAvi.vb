@@ -440,11 +440,6 @@ Module mdlAvi
         Dim intMaxNo As Integer
         Dim intStD As Integer
         Dim i As Integer
-        Dim j As Integer
-        Dim k As Integer
-        Dim l As Integer
-        Dim m As Integer
-        Dim n As Integer
 
         If pintID = 1 Then
             intStD = DEF_SOF_START
@@ -475,32 +470,27 @@ Module mdlAvi
         End If
 
         For i = 0 To Sys.intCountChapter - 1
-            j = i
-            Sys.structFileNo(j).intStartNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOST + intStart * DEF_EOF_JPGTR)
-            Sys.structFileNo(j).intEvtNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOTR + intStart * DEF_EOF_JPGTR)
-            Sys.structFileNo(j).intEndNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOED + intStart * DEF_EOF_JPGTR)
+            Sys.structFileNo(i).intStartNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOST + intStart * DEF_EOF_JPGTR)
+            Sys.structFileNo(i).intEvtNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOTR + intStart * DEF_EOF_JPGTR)
+            Sys.structFileNo(i).intEndNo = BitConverter.ToInt16(pbytData, intStD + DEF_SOF_FNOED + intStart * DEF_EOF_JPGTR)
 
-            k = i
-            Sys.structOfsAdr(k).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFST + intStart * DEF_EOF_JPGTR)
-            Sys.structOfsAdr(k).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFTR + intStart * DEF_EOF_JPGTR)
-            Sys.structOfsAdr(k).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFED + intStart * DEF_EOF_JPGTR)
+            Sys.structOfsAdr(i).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFST + intStart * DEF_EOF_JPGTR)
+            Sys.structOfsAdr(i).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFTR + intStart * DEF_EOF_JPGTR)
+            Sys.structOfsAdr(i).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_FOFED + intStart * DEF_EOF_JPGTR)
 
-            l = i
-            Sys.structIdxAdr(l).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFST + intStart * DEF_EOF_JPGTR)
-            Sys.structIdxAdr(l).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFTR + intStart * DEF_EOF_JPGTR)
-            Sys.structIdxAdr(l).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFED + intStart * DEF_EOF_JPGTR)
+            Sys.structIdxAdr(i).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFST + intStart * DEF_EOF_JPGTR)
+            Sys.structIdxAdr(i).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFTR + intStart * DEF_EOF_JPGTR)
+            Sys.structIdxAdr(i).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_SOF_IOFED + intStart * DEF_EOF_JPGTR)
 
-            m = i
-            Sys.structJpgSiz(m).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGST + intStart * DEF_EOF_JPGTR)
-            Sys.structJpgSiz(m).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGTR + intStart * DEF_EOF_JPGTR)
-            Sys.structJpgSiz(m).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGED + intStart * DEF_EOF_JPGTR)
+            Sys.structJpgSiz(i).intStartNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGST + intStart * DEF_EOF_JPGTR)
+            Sys.structJpgSiz(i).intEvtNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGTR + intStart * DEF_EOF_JPGTR)
+            Sys.structJpgSiz(i).intEndNo = BitConverter.ToInt32(pbytData, intStD + DEF_EOF_JPGED + intStart * DEF_EOF_JPGTR)
 
-            n = i
-            Sys.structEncTime(n).lngStartEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPEST + intStart * DEF_EOF_JPGTR) '' 秒単位時間（ブランクあり）
-            Sys.structEncTime(n).lngEndEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPEED + intStart * DEF_EOF_JPGTR)    '' cc単位時間（ブランクあり）
-            Sys.structEncTime(n).lngDevTim = Sys.structEncTime(n).lngEndEnc - Sys.structEncTime(n).lngStartEnc
-            Sys.structEncTime(n).lngEvntEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPETR + intStart * DEF_EOF_JPGTR)
-            Sys.structEncTime(n).lngEDevTim = Sys.structEncTime(n).lngEvntEnc - Sys.structEncTime(n).lngStartEnc
+            Sys.structEncTime(i).lngStartEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPEST + intStart * DEF_EOF_JPGTR) '' 秒単位時間（ブランクあり）
+            Sys.structEncTime(i).lngEndEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPEED + intStart * DEF_EOF_JPGTR)    '' cc単位時間（ブランクあり）
+            Sys.structEncTime(i).lngDevTim = Sys.structEncTime(i).lngEndEnc - Sys.structEncTime(i).lngStartEnc
+            Sys.structEncTime(i).lngEvntEnc = BitConverter.ToInt64(pbytData, intStD + DEF_EOF_JPETR + intStart * DEF_EOF_JPGTR)
+            Sys.structEncTime(i).lngEDevTim = Sys.structEncTime(i).lngEvntEnc - Sys.structEncTime(i).lngStartEnc
 
             Sys.intMkComp(i) = 0
             Sys.intMkSaveNo(i) = 0
