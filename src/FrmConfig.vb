@@ -1237,7 +1237,7 @@ Friend Class FrmConfig
             FnAttB = FnAttB And Not FileAttributes.ReadOnly
             File.SetAttributes(strFileName, FnAttB)
 
-            File.WriteAllBytes(Sys.strRootDir & "setup.dat", bytCData)
+            File.WriteAllBytes(strFileName, bytCData)
             FnAttB = FnAttB Or FileAttributes.ReadOnly
             File.SetAttributes(strFileName, FnAttB)
             blnOKNG = True
